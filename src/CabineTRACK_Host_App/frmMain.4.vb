@@ -1,0 +1,99 @@
+Imports RenleTro
+Imports RenleTro.CabineTRACK.CALVENEX
+Imports RenleTro.CabineTRACK.Lordezo
+Imports RenleTro.RFID.EPCglobal
+Imports App.Singletons
+
+Namespace CabineTRACK_Host_App
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Scans every row and compares the queue-name column exactly. Returns Nothing when no row
+    ''' matches, so callers must check for it; if names repeat, the first matching row wins.
+    ''' </summary>
+    Private Function FindItemByTag(ByVal strQueueName As String) As ListViewItem
+        For Each item As ListViewItem In Me.lvCrateQueue.Items
+            If item.SubItems(CType(CrateQueueColumn.QueueName, Integer)).Text = strQueueName Then
+                Return item
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Same linear scan, over the EvacName column. Returns Nothing when absent, and the first match
+    ''' wins on duplicates.
+    ''' </summary>
+    Private Function FindItemByText(ByVal strEvacName As String) As ListViewItem
+        For Each item As ListViewItem In Me.lvCrateQueue.Items
+            If item.SubItems(CType(CrateQueueColumn.EvacName, Integer)).Text = strEvacName Then
+                Return item
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    Private Sub SetStatusLabel(ByVal cmdLabel As ToolStripStatusLabel, ByVal Status As String, ByVal connectedStatus As Boolean)
+        ' Paired with CheckInvokeComplete at the end; keep every label update between the two
+        ' calls.
+        Me.CheckInvokeRequired()
+
+        If connectedStatus Then
+            cmdLabel.Text = Status & StringTable.ReadString(10849)
+            cmdLabel.ForeColor = Color.Green
+            cmdLabel.BackColor = SystemColors.Control
+            ' Cleared so the failure tooltip from a previous disconnect does not linger after
+            ' reconnecting.
+            cmdLabel.ToolTipText = Nothing
+            cmdLabel.IsLink = EmbeddedBytes.ReadInt(3928) <> 0
+        Else
+            cmdLabel.Text = Status & StringTable.ReadString(10876)
+            cmdLabel.ForeColor = Color.White
+            cmdLabel.BackColor = Color.Red
+            cmdLabel.ToolTipText = StringTable.ReadString(10905) & Status & StringTable.ReadString(11053)
+            cmdLabel.IsLink = EmbeddedBytes.ReadInt(3932) <> 0
+        End If
+        Me.Invalidate()
+        Me.CheckInvokeComplete()
+
+    End Sub
+
+#Region " Saving/Restoring Window State "
+
+    Protected Sub SaveWindowState()
+        ' While maximized or minimized, Bounds describes that state, so RestoreBounds is stored to
+        ' keep the normal-size rectangle.
+        If Me.WindowState = FormWindowState.Normal Then
+            App.Configuration.WindowLocation = Me.Bounds
+        Else
+            App.Configuration.WindowLocation = Me.RestoreBounds
+        End If
+        App.Configuration.WindowState = Me.WindowState
+        App.Configuration.WindowSize = Me.Size
+        App.Configuration.MinimizeToSysTray = Me.MinimizeToSysTray
+        App.Configuration.Write()
+    End Sub
+
+    Protected Sub RestoreWindowState()
+        Dim winBounds As Rectangle = App.Configuration.WindowLocation
+        ' An empty rectangle means nothing was saved yet, so the form keeps its designer bounds.
+        If Not winBounds.IsEmpty Then
+            Me.Bounds = App.Configuration.WindowLocation
+        End If
+        Me.Size = App.Configuration.WindowSize
+        ' WindowState is applied last, after the geometry has been set.
+        Me.WindowState = App.Configuration.WindowState
+        Me.MinimizeToSysTray = App.Configuration.MinimizeToSysTray
+    End Sub
+
+#End Region
+
+    Private Shared Sub ApplySubItemStyle(ByVal Item As ListViewItem.ListViewSubItem, ByVal Value As String, ByVal Background As Color, ByVal Foreground As Color)
+        Item.Text = Value
+        Item.BackColor = Background
+        Item.ForeColor = Foreground
+    End Sub
+
+End Class
+End Namespace
