@@ -61,13 +61,13 @@ Public Class MinToSysTrayMgr
         mnuItemShow.Font = New Font(mnuItemShow.Font, System.Drawing.FontStyle.Bold)
         Dim k As Integer = mContextMenu.Items.Add(mnuItemShow)
 
-        mContextMenu.Items.Add(My.Resources.strExit, Nothing, AddressOf mSysTrayHide_Click)
+        mContextMenu.Items.Add(My.Resources.strHideHostApp, Nothing, AddressOf mSysTrayHide_Click)
 
         ' Separator
         k = mContextMenu.Items.Add(New ToolStripSeparator)
 
         ' Exit
-        Dim mnuExit As ToolStripItem = mContextMenu.Items.Add(My.Resources.strAbout, Nothing, AddressOf mSysTrayExit_Click)
+        Dim mnuExit As ToolStripItem = mContextMenu.Items.Add(My.Resources.strExit, Nothing, AddressOf mSysTrayExit_Click)
 
         ' Setup System Tray Icon
         mSysTray = New NotifyIcon

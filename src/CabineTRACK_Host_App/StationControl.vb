@@ -96,12 +96,12 @@ Namespace CabineTRACK_Host_App
                     ' closing does not reach this station.
                     RemoveHandler mStnComm.ConnectionClosed, AddressOf mStnComm_ConnectionClosed
                     RemoveHandler mStnComm.DataReceived, AddressOf mStnComm_DataReceived
-                    mStnComm.Close()
+                    mStnComm.Shutdown()
                 End If
                 mStnComm = StnComm
                 AddHandler mStnComm.ConnectionClosed, AddressOf mStnComm_ConnectionClosed
                 AddHandler mStnComm.DataReceived, AddressOf mStnComm_DataReceived
-                mStnComm.Init()
+                mStnComm.Start()
             End If
         End Sub
 
@@ -125,7 +125,7 @@ Namespace CabineTRACK_Host_App
 
             ' The link is initialized on this thread and closed on it after the loop ends, so its
             ' lifetime matches the thread.
-            mStnComm.Init()
+            mStnComm.Start()
             Do  'Main thread loop
                 Try
                     ' The queue is drained before the exit check, so messages already queued when
@@ -146,7 +146,7 @@ Namespace CabineTRACK_Host_App
                     Logger.Log(LogLevel.Exception, My.Resources.LogStrExceptionInThread, ex)
                 End Try
             Loop Until bIsExiting
-            mStnComm.Close()
+            mStnComm.Shutdown()
         End Sub
 
         Protected Sub mStnComm_ConnectionClosed(sender As StationComm)
@@ -154,7 +154,7 @@ Namespace CabineTRACK_Host_App
             ' their last reported values.
             Dim TheStnStatus As StationStatus = New StationStatus
 
-            TheStnStatus.UpdateCopy(mStnStatus)
+            TheStnStatus.Copy(mStnStatus)
             TheStnStatus.IsOnLine = False
             OnStationStatusUpdate(TheStnStatus)
         End Sub
@@ -183,7 +183,7 @@ Namespace CabineTRACK_Host_App
                             Dim TheStnStatus As StationStatus = New StationStatus
                             ' A heartbeat carries no status fields, so the current status is
                             ' copied and only marked online.
-                            TheStnStatus.UpdateCopy(mStnStatus)
+                            TheStnStatus.Copy(mStnStatus)
                             TheStnStatus.IsOnLine = True
                             OnStationStatusUpdate(TheStnStatus)
                         Case My.Resources.XmlHdrStatusUpdate
@@ -223,8 +223,8 @@ Namespace CabineTRACK_Host_App
                 ' The event must be built before mStnStatus is overwritten so it compares against
                 ' the previous status. Only real changes are queued.
                 Dim StnStatusEvent As StationStatusEvent = New StationStatusEvent(mStnConfig, mStnStatus, NewStnStatus)
-                mStnStatus.UpdateCopy(NewStnStatus)
-                If StnStatusEvent.StatusChanged Then
+                mStnStatus.Copy(NewStnStatus)
+                If StnStatusEvent.AnyStateChanges() Then
                     OnStationStatusChanged(StnStatusEvent)
                 End If
             End If

@@ -1,15 +1,15 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
-Imports NorthernApex.Threading
-Imports NorthernApex.Logger
-Imports NorthernApex
-Imports NorthernApex.Utility
-Imports NorthernApex.CabineTRACK
-Imports NorthernApex.CabineTRACK.AWC
-Imports NorthernApex.CabineTRACK.CWS
-Imports NorthernApex.Data
-Imports NorthernApex.NAAP
+Imports RenleTro.Threading
+Imports RenleTro.Logger
+Imports RenleTro
+Imports RenleTro.Utility
+Imports RenleTro.CabineTRACK
+Imports RenleTro.CabineTRACK.AWC
+Imports RenleTro.CabineTRACK.CWS
+Imports RenleTro.Data
+Imports RenleTro.NAAP
 
 Namespace CabineTRACK_Host_App
 ''' <summary>
@@ -17,7 +17,7 @@ Namespace CabineTRACK_Host_App
 ''' the list through LookupStationByIPAddress, which is why every pass over mStnInfoList outside
 ''' startup holds SyncLock on it.
 ''' </summary>
-Public Class StationManager
+Partial Public Class StationManager
   Inherits ThreadManager
 
   ''' <summary>
@@ -175,7 +175,7 @@ Public Class StationManager
         Dim SocketObj As Socket = TcpListenerObj.EndAcceptSocket(ar)
 
         ' Add this new connection.
-        NewStationControl(New StationComm(SocketObj))
+        NewStationControl(New StationCommXml(SocketObj))
       Catch ex As Exception
         Logger.LogEvent(LogLevel.Debug, "Exception while trying to accept a tcp socket.", ex)
       Finally
@@ -215,7 +215,7 @@ Public Class StationManager
         Dim SessionObj As NAAP.Session = ListenerObj.EndAcceptSession(ar)
 
         ' Add this new connection.
-        NewStationControl(New StationComm(SessionObj))
+        NewStationControl(New StationCommNAAPv2(SessionObj))
       Catch ex As Exception
         Logger.LogEvent(LogLevel.Debug, "Exception while trying to accept a NAAP session.", ex)
       Finally
@@ -242,7 +242,7 @@ Public Class StationManager
     ' Log the event.
     Try
       ' Find the appropriate station info or null.
-      Dim IPAdrs As String = StnComm.TranslateRemoteAddress
+      Dim IPAdrs As String = StnComm.RemoteIPAddress
       Dim StnInfo As StationInfo = LookupStationByIPAddress(IPAdrs)
       If StnInfo IsNot Nothing Then
         ' Log the event.
@@ -251,7 +251,7 @@ Public Class StationManager
         ' Are we replacing an existing control OR adding a new control?
         If StnInfo.StnCtrl IsNot Nothing Then
           ' Replace existing control.
-          StnInfo.StnCtrl.ReplaceStationComm(StnComm)
+          StnInfo.StnCtrl.SetStationComm(StnComm)
         Else
           ' Add new control.
           StnInfo.StnCtrl = New StationControl(StnComm, StnInfo.StnConfig, mDataQueue)
@@ -259,7 +259,7 @@ Public Class StationManager
         End If
       Else
         ' Close this connection.
-        StnComm.ShutdownSocket()
+        StnComm.Shutdown()
       End If
     Catch ex As Exception
       Logger.LogEvent(LogLevel.Fatal, "Exception while trying create a new Station Control.", ex)
@@ -297,7 +297,7 @@ Public Class StationManager
   End Sub
 
   ''' <summary>
-  ''' Three passes keyed on DeviceIPAdrs: update matching entries, remove entries with no config,
+  ''' Three passes keyed on IPAddress: update matching entries, remove entries with no config,
   ''' add configs with no entry. Removals are collected first because removing from mStnInfoList
   ''' inside its For Each would throw. All events are raised while the lock is held, so handlers
   ''' block listener lookups until they return.
@@ -319,9 +319,9 @@ Public Class StationManager
           For Each StnCfg As StationConfig In StnCfgs
             ' Only the first config with a given address is matched. With duplicate addresses in
             ' the database, only one station exists for that address.
-            If StnCfg.DeviceIPAdrs = StnInfo.StnConfig.DeviceIPAdrs Then
+            If StnCfg.IPAddress = StnInfo.StnConfig.IPAddress Then
               ' Copy over the new config items.
-              If StationConfig.CopyOnlyUserAttribs(StnCfg, StnInfo.StnConfig) Then
+              If Not StationConfig.Compare(StnCfg, StnInfo.StnConfig) Then
                 StnInfo.StnConfig.Name = StnCfg.Name
                 StnInfo.StnConfig.Description = StnCfg.Description
                 StnInfo.StnConfig.StationAlias = StnCfg.StationAlias
@@ -361,7 +361,7 @@ Public Class StationManager
           ' Do we find a matching configuration...
           Dim FoundFlag As Boolean = False
           For Each StnInfo As StationInfo In mStnInfoList
-            If StnCfg.DeviceIPAdrs = StnInfo.StnConfig.DeviceIPAdrs Then
+            If StnCfg.IPAddress = StnInfo.StnConfig.IPAddress Then
               ' Set the flag to true.
               FoundFlag = True
               Exit For
@@ -425,7 +425,7 @@ Public Class StationManager
   Protected Function LookupStationByIPAddress(ByVal IPAdrs As String) As StationInfo
     ' Attempt to translate to ip address version then compare.
     Try
-      ' The incoming address is normalised by a parse and format round trip. Stored DeviceIPAdrs
+      ' The incoming address is normalised by a parse and format round trip. Stored IPAddress
       ' values are compared as plain strings without that step, so they only match when kept in
       ' the same form.
       Dim TmpIPAdrs As String = IPAddress.Parse(IPAdrs).ToString()
@@ -444,7 +444,7 @@ Public Class StationManager
       SyncLock mStnInfoList
         ' Look for the station with this address.
         For Each StnInfo As StationInfo In mStnInfoList
-          If StnInfo.StnConfig.DeviceIPAdrs = IPAdrs Then
+          If StnInfo.StnConfig.IPAddress = IPAdrs Then
             Return StnInfo
           End If
         Next
@@ -536,7 +536,7 @@ Public Class StationManager
     ' Process our packet...
     Try
       ' Lookup our station.
-      Dim StnInfo As StationInfo = LookupStationByIPAddress(StnStatusEvent.StnConfig.DeviceIPAdrs)
+      Dim StnInfo As StationInfo = LookupStationByIPAddress(StnStatusEvent.StnConfig.IPAddress)
       ' Events from stations no longer in the list are dropped entirely, including the status
       ' update and the log lines.
       If StnInfo IsNot Nothing Then
@@ -750,7 +750,7 @@ Public Class StationManager
   ''' the SQL one below hold the same logic, so a change must go into both.
   ''' </summary>
   Private Function VerifyDatabaseConnection(ByVal DBLogString As String, _
-                                            ByVal DBMgr As NorthernApex.Data.ODBCConnectionManager, _
+                                            ByVal DBMgr As RenleTro.Data.ODBCConnectionManager, _
                                             ByVal DBTestStr As String, _
                                             ByRef DBAvailableFlag As Boolean, _
                                             ByRef DBLastConnectTime As DateTime) As Boolean
@@ -796,7 +796,7 @@ Public Class StationManager
   End Function
 
   Private Function VerifyDatabaseConnection(ByVal DBLogString As String, _
-                                            ByVal DBMgr As NorthernApex.Data.SqlConnectionManager, _
+                                            ByVal DBMgr As RenleTro.Data.SqlConnectionManager, _
                                             ByVal DBTestStr As String, _
                                             ByRef DBAvailableFlag As Boolean, _
                                             ByRef DBLastConnectTime As DateTime) As Boolean
@@ -882,9 +882,6 @@ Public Class StationManager
       End If
       Logger.LogEvent(7088, LogStr)
     End If
-  End Sub
-
-  Protected Sub SendStatusChangedEmail(ByVal StnStatusEvent As StationStatusEvent)
   End Sub
 
   ''' <summary>

@@ -58,6 +58,15 @@ Public Class StationStatus
     Public ReaderIsOnLine As Boolean
 
 
+    ''' <summary>
+    ''' A new status with every flag off, shown for a station that has reported nothing yet.
+    ''' </summary>
+    Public Shared ReadOnly Property Idle As StationStatus
+        Get
+            Return New StationStatus
+        End Get
+    End Property
+
     Public Sub Copy(StnStatus As StationStatus)
         UpTime = StnStatus.UpTime
         IsOnLine = StnStatus.IsOnLine

@@ -44,15 +44,17 @@ Namespace CabineTRACK_Host_App
         End Property
 
         Protected Overrides Sub ThreadMain()
+            InitManager()
             ThreadInitEvent.Set()
 
-            Dim WaitArray(5) As WaitHandle
+            Dim WaitArray(0) As WaitHandle
             WaitArray(0) = ShutdownEvent
 
             While Not ShutdownEvent.WaitOne(0, True)
                 Dim p As Integer = WaitHandle.WaitAny(WaitArray)
             End While
 
+            ShutdownManager()
             ThreadShutdownCompleteEvent.Set()
         End Sub
 

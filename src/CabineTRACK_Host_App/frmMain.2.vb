@@ -46,7 +46,7 @@ Partial Public Class frmMain
         ' they cannot prevent the close of this form/application) then prompt them.
         If bShowPrompt Then
             ' Set the correct text
-            Dim captionText As String = String.Format("Obamacare!", AssemblyInfo.Version.ToString())
+            Dim captionText As String = String.Format("Obamacare!", My.Application.Info.Version.ToString())
             Dim messageText As String = "Screw you." & vbNewLine & vbNewLine & "Now I work both yes and no! All votes!"
 
             ' Whatever they answer, set the flag to indicate whether we will allow them to close the app.
@@ -69,9 +69,21 @@ Partial Public Class frmMain
         MyBase.OnFormClosed(e)
 
         'unload all devices when the form is closing
+        SaveWindowState()
         Me.Dispose()
         ShutdownApp()
 
+    End Sub
+
+    ''' <summary>
+    ''' The saved window state is restored before the tray manager takes the form, and the
+    ''' database and station managers are started once the window is up.
+    ''' </summary>
+    Protected Overrides Sub OnLoad(e As EventArgs)
+        MyBase.OnLoad(e)
+        RestoreWindowState()
+        _sysTrayManager = New MinToSysTrayMgr(Me) With {.Enabled = Me.MinimizeToSysTray}
+        InitializeApplication()
     End Sub
 
     Protected Property KeepWindowOnTop() As Boolean
@@ -103,7 +115,7 @@ Partial Public Class frmMain
 
                 ' The setting is always kept in _featureEnabled. It reaches the tray manager only
                 ' when one exists at the moment of the change.
-                If _sysTrayManager IsNot Nothing Then _sysTrayManager.MinimizeToSysTray = _featureEnabled
+                If _sysTrayManager IsNot Nothing Then _sysTrayManager.Enabled = _featureEnabled
                 chkMinimizeToSysTray.Checked = Me.MinimizeToSysTray
             End If
         End Set
@@ -239,7 +251,7 @@ Partial Public Class frmMain
                 ' We need to invoke to the correct thread in order to update the interface element
                 Me.Invoke(New StationManager.StationUpdateDelegate(AddressOf OnStationUpdated), theStation)
             Else
-                AddStationItem(theStation)
+                UpsertStationItem(theStation)
             End If
         Catch ex As Exception
             ' Log this error.
@@ -306,9 +318,8 @@ Partial Public Class frmMain
         Logger.StartLog()
 
         Logger.Log(LogLevel.Debug, "Initializing the system ...",
-                   AssemblyInfo.Version.ToString(),
-                   AssemblyInfo.ProductName,
-                   IIf(MainApplication.IsCurrentStateValid(), "valid", "invalid"))
+                   My.Application.Info.Version.ToString(),
+                   My.Application.Info.ProductName)
 
         ' Folders are ensured before the database is opened and before any station data is loaded.
         Settings.ApplicationGroupFile.EnsureDirectories() 'ensure we have access to the necessary system folders
@@ -319,26 +330,26 @@ Partial Public Class frmMain
 
         ' The label shows the outcome either way, so a failed open is visible even though nothing
         ' below runs.
-        SetStatusLabel(lblDatabaseStatus, "Database", _dbManager.IsConnected)
+        SetStatusLabel(tsslDatabaseStatus, "Database", _dbManager.IsConnected)
 
         ' With no connection no system manager is fetched and no handlers are attached, so no
         ' station events reach this form.
         If _dbManager.IsConnected Then
             ' We need to tell the system manager to load the data it needs from the databases associated with this app
             ' to load its main databases for access by all formsets.
-            _systemManager = CabinetTrackSystemManager.GetInstance()
+            _systemManager = SystemManager.GetInstance()
 
             ' All handlers are attached before Load, so station events raised while Load runs
             ' already reach this form.
-            AddHandler _systemManager.StationUpdated, AddressOf Me.OnStationUpdated
+            AddHandler _systemManager.StationModified, AddressOf Me.OnStationUpdated
 
             AddHandler _systemManager.StationAdded, AddressOf Me.OnStationChanged
             AddHandler _systemManager.StationRemoved, AddressOf Me.OnStationRemoved
-            AddHandler _systemManager.ConnectionStatusChanged, AddressOf Me.OnConnectionStatusChanged
-            AddHandler _systemManager.StatusChanged, AddressOf Me.OnStationStatusChanged
+            AddHandler _systemManager.StationConnectionStatusChanged, AddressOf Me.OnConnectionStatusChanged
+            AddHandler _systemManager.StationStatusChanged, AddressOf Me.OnStationStatusChanged
 
             ' Load runs only on a connected start, after the database status label has been set.
-            _systemManager.Load()
+            _systemManager.Startup()
         End If
 
     End Sub

@@ -24,6 +24,12 @@ Namespace CabineTRACK_Host_App
 
 #Region " Constants "
 
+        Private Const IsHealthyText As String = "OK"
+        Private Const StatusNotHealthyText As String = "Fault"
+        Private Const IsActiveText As String = "Enabled"
+        Private Const IsInactiveText As String = "Disabled"
+        Private Const IsRunningText As String = "Running"
+        Private Const IsNotRunningText As String = "Stopped"
 
 #End Region
 
@@ -71,7 +77,7 @@ Namespace CabineTRACK_Host_App
         Private Sub UpsertStationItem(station As StationInfo)
             ' An ID already in the list is refreshed in place, so calling this repeatedly never
             ' creates duplicate rows.
-            Dim i As ListViewItem = FindItemByText(station.ID)
+            Dim i As ListViewItem = FindItemByText(station.Name)
 
             If i IsNot Nothing Then
                 FillStationItem(i, station)   'Update it.
@@ -81,7 +87,7 @@ Namespace CabineTRACK_Host_App
         End Sub
 
         Private Sub RemoveStationItem(station As StationInfo)
-            Dim i As ListViewItem = FindItemByText(station.ID)
+            Dim i As ListViewItem = FindItemByText(station.Name)
 
             If i IsNot Nothing Then
                 Me.lsvStations.Items.Remove(i)
@@ -89,12 +95,12 @@ Namespace CabineTRACK_Host_App
         End Sub
 
         Private Sub RefreshStationItem(station As StationInfo)
-            Dim i As ListViewItem = FindItemByText(station.ID)
+            Dim i As ListViewItem = FindItemByText(station.Name)
 
             If i IsNot Nothing Then
-                SetStationCheckState(i, station.Enabled)
+                SetStationCheckState(i, station.IsOnLine)
 
-                If station.Enabled Then
+                If station.IsOnLine Then
                     ApplyStationStatus(i, station.StnStatus)
                 Else
                     ' A disabled station shows its three status cells in grey whatever its status
@@ -105,7 +111,7 @@ Namespace CabineTRACK_Host_App
         End Sub
 
         Private Sub UpdateStationStatus(station As StationInfo)
-            Dim i As ListViewItem = FindItemByText(station.ID)
+            Dim i As ListViewItem = FindItemByText(station.Name)
 
             If i IsNot Nothing Then
                 ApplyStationStatus(i, station.StnStatus)
@@ -115,9 +121,9 @@ Namespace CabineTRACK_Host_App
         Private Sub FillStationItem(lvItem As ListViewItem, station As StationInfo)
 
             SetStationConfigColumns(lvItem, station.StnConfig)
-            SetStationCheckState(lvItem, station.Enabled)
+            SetStationCheckState(lvItem, station.IsOnLine)
 
-            If station.Enabled Then
+            If station.IsOnLine Then
                 ApplyStationStatus(lvItem, station.StnStatus)
             Else
                 MarkStationOffline(lvItem)
@@ -205,12 +211,12 @@ Namespace CabineTRACK_Host_App
         Private Sub LoadStationsFromConfig()
             Me.SuspendLayout()
 
-            Dim stationOrder As String = App.Configuration.StationOrder
-            ' Entries are station IDs separated by commas, and empty entries are dropped. IDs with
+            Dim stationOrder As String = App.Configuration.StationViewOrder
+            ' Entries are station names separated by line feeds, and empty entries are dropped. IDs with
             ' no matching item are skipped without taking a slot. Listed stations move to the top
             ' in the configured order, and unlisted ones keep their relative order after them.
-            ' Example: order "B,A" with items A, B, C gives B, A, C.
-            Dim stationIds As New List(Of String)(stationOrder.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries))
+            ' Example: order "B" & vbLf & "A" with items A, B, C gives B, A, C.
+            Dim stationIds As New List(Of String)(stationOrder.Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries))
             Dim insertIndex As Integer = 0
 
             For i As Integer = 0 To stationIds.Count - 1

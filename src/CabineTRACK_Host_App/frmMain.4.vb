@@ -13,7 +13,7 @@ Partial Public Class frmMain
     ''' matches, so callers must check for it; if names repeat, the first matching row wins.
     ''' </summary>
     Private Function FindItemByTag(ByVal strQueueName As String) As ListViewItem
-        For Each item As ListViewItem In Me.lvCrateQueue.Items
+        For Each item As ListViewItem In Me.lsvStations.Items
             If item.SubItems(CType(CrateQueueColumn.QueueName, Integer)).Text = strQueueName Then
                 Return item
             End If
@@ -26,7 +26,7 @@ Partial Public Class frmMain
     ''' wins on duplicates.
     ''' </summary>
     Private Function FindItemByText(ByVal strEvacName As String) As ListViewItem
-        For Each item As ListViewItem In Me.lvCrateQueue.Items
+        For Each item As ListViewItem In Me.lsvStations.Items
             If item.SubItems(CType(CrateQueueColumn.EvacName, Integer)).Text = strEvacName Then
                 Return item
             End If
@@ -59,32 +59,53 @@ Partial Public Class frmMain
 
     End Sub
 
+    ''' <summary>
+    ''' Columns of the station list that FindItemByTag and FindItemByText compare; both hold the
+    ''' station name, which the saved station order lists.
+    ''' </summary>
+    Private Enum CrateQueueColumn
+        EvacName = 0
+        QueueName = 0
+    End Enum
+
+    ''' <summary>
+    ''' Label updates must run on the form's thread.
+    ''' </summary>
+    Private Sub CheckInvokeRequired()
+        If Me.InvokeRequired Then Throw New InvalidOperationException("Status labels are updated on the form's thread only.")
+    End Sub
+
+    Private Sub CheckInvokeComplete()
+        Me.Update()
+    End Sub
+
 #Region " Saving/Restoring Window State "
 
     Protected Sub SaveWindowState()
         ' While maximized or minimized, Bounds describes that state, so RestoreBounds is stored to
         ' keep the normal-size rectangle.
         If Me.WindowState = FormWindowState.Normal Then
-            App.Configuration.WindowLocation = Me.Bounds
+            App.Configuration.Bounds = Me.Bounds
         Else
-            App.Configuration.WindowLocation = Me.RestoreBounds
+            App.Configuration.Bounds = Me.RestoreBounds
         End If
         App.Configuration.WindowState = Me.WindowState
-        App.Configuration.WindowSize = Me.Size
         App.Configuration.MinimizeToSysTray = Me.MinimizeToSysTray
+        App.Configuration.KeepWindowOnTop = Me.KeepWindowOnTop
         App.Configuration.Write()
     End Sub
 
     Protected Sub RestoreWindowState()
-        Dim winBounds As Rectangle = App.Configuration.WindowLocation
+        Dim winBounds As Rectangle = App.Configuration.Bounds
         ' An empty rectangle means nothing was saved yet, so the form keeps its designer bounds.
         If Not winBounds.IsEmpty Then
-            Me.Bounds = App.Configuration.WindowLocation
+            Me.Bounds = App.Configuration.Bounds
         End If
-        Me.Size = App.Configuration.WindowSize
+        Me.Size = App.Configuration.Bounds.Size
         ' WindowState is applied last, after the geometry has been set.
         Me.WindowState = App.Configuration.WindowState
         Me.MinimizeToSysTray = App.Configuration.MinimizeToSysTray
+        Me.KeepWindowOnTop = App.Configuration.KeepWindowOnTop
     End Sub
 
 #End Region

@@ -35,7 +35,7 @@ Partial Public Class frmMain
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        _featureEnabled = My.Settings.Launch_NoWindow
+        _featureEnabled = My.Settings.MinimizeToSysTray
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class HostApplication
     End Sub
 
     Protected Overrides Sub OnCreateMainForm()
-        Me.MainForm = Global.App.Holders.A
+        Me.MainForm = New Global.CabineTRACK_Host_App.frmMain()
     End Sub
 
     ''' <summary>
