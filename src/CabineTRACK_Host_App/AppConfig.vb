@@ -31,6 +31,10 @@ Public Class AppConfig : Inherits AppConfiguration
     ''' Empty rather than Nothing, so a reset leaves a usable string.
     ''' </summary>
     Private Const cDefaultStationViewOrder As String = ""
+    ''' <summary>
+    ''' Snapshot rows older than this many days are removed.
+    ''' </summary>
+    Private Const cDefaultDaysPriorToKeepHistoricalRecords As Integer = 30
 
     ''' <summary>
     ''' Eight table names separated by commas, with no spaces between them.
@@ -165,6 +169,15 @@ Public Class AppConfig : Inherits AppConfiguration
         End Set
     End Property
 
+    Private _DaysPriorToKeepHistoricalRecords As Integer
+    Public Property DaysPriorToKeepHistoricalRecords As Integer
+        Get
+            Return _DaysPriorToKeepHistoricalRecords
+        End Get
+        Set(value As Integer)
+            _DaysPriorToKeepHistoricalRecords = value
+        End Set
+    End Property
 
     Private _SnapshotTableNames As String
     Public Property SnapshotTableNames As String
@@ -378,6 +391,7 @@ Public Class AppConfig : Inherits AppConfiguration
         _ListenPort = cDefaultListenPort
         _RFIDExportBackupLogStopTime = cDefaultRFIDExportBackupLogStopTime
         _StationViewOrder = cDefaultStationViewOrder
+        _DaysPriorToKeepHistoricalRecords = cDefaultDaysPriorToKeepHistoricalRecords
         _SnapshotTableNames = cDefaultSnapshotTableNames
         _SQLCabineTRACKDataSource = cDefaultSQLCabineTRACKDataSource
         _SQLCabineTRACKInitialCatalog = cDefaultSQLCabineTRACKInitialCatalog

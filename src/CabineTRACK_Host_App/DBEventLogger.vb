@@ -39,7 +39,7 @@ Public Class DBEventLogger
                 LogInProgress += 1
 
                 Try
-                    Dim DB As DBManager = DBManager.GetDB()
+                    Dim DB As DBManager = DBManager.GetInstance()
                     If DB IsNot Nothing Then
 #If DEBUG Then
                         Debug.Print("DBEventLogger.LogMessage: Writing event to database...")

@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports RenleTro.CabineTRACK.CWS
 Imports RenleTro.Data
@@ -13,10 +14,12 @@ Public Class DBManager
 #Region "Singleton Code"
     Protected Sub New()
         m_Connected = True
-        m_DebugLogPath = IO.Path.Combine(Configuration.AppSettings(Of ApplicationFolderSettings).Current.LogFolder, "DB")
+        m_DebugLogPath = IO.Path.Combine(log_dir, "DB")
     End Sub
     Private m_Connected As Boolean
     Private ReadOnly m_DebugLogPath As String
+    Private ReadOnly log_dir As String = Path.GetFullPath(Path.Combine(My.Application.Info.DirectoryPath,
+                                                                       "Logs"))
 
     Private Shared Instance As DBManager = New DBManager
 
@@ -27,7 +30,7 @@ Public Class DBManager
 
 #Region "Stations"
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function GetStationList() As List(Of StationConfig)
+    Public Function GetAllStationConfigs() As List(Of StationConfig)
         Dim ret As New List(Of StationConfig)
 
         If DataBaseOpen() Then
@@ -41,7 +44,7 @@ Public Class DBManager
                         Try
                             NewStn.Name = DbStropAlphaDash(CStr(Resultset("Name")), "-_", False)
                             NewStn.Description = DbStropAlphaDash(CStr(Resultset("Description")), "", False)
-                            NewStn.Location = DbStropAlphaDash(CStr(Resultset("Location")), "-_ ", False)
+                            NewStn.IPAddress = DbStropAlphaDash(CStr(Resultset("Location")), ".-_ ", False)
                             NewStn.StationAlias = DbStropAlphaDash(CStr(Resultset("StationAlias")), Nothing, False)
 
                             ret.Add(NewStn)
@@ -91,7 +94,7 @@ Public Class DBManager
 
 #Region "Stations"
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function UpdateStation(ByVal StnInfo As StationConfig) As Boolean
+    Public Function UpdateStationConfig(ByVal StnInfo As StationConfig) As Boolean
 
         If Not DataBaseOpen() Then Return False
 
@@ -99,7 +102,7 @@ Public Class DBManager
             Dim Cmd As String = String.Format("UPDATE Stations SET Name='{0}',Description='{1}',Location='{2}',StationAlias='{3}' WHERE Name='{0}';",
                                               DbText(StnInfo.Name, 0),
                                               DbText(StnInfo.Description, 0),
-                                              DbText(StnInfo.Location, 0),
+                                              DbText(StnInfo.IPAddress, 0),
                                               DbText(StnInfo.StationAlias, 0))
 
             Return ExecNonQuery(Me, Cmd) = 1
@@ -111,7 +114,7 @@ Public Class DBManager
         Return False
     End Function
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function AddStation(ByVal StnInfo As StationConfig, ByVal SeqNum As Integer) As Boolean
+    Public Function AddStationConfig(ByVal StnInfo As StationConfig, ByVal SeqNum As Integer) As Boolean
 
         If Not DataBaseOpen() Then Return False
 
@@ -120,7 +123,7 @@ Public Class DBManager
         Return True
     End Function
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function DeleteStation(ByVal Name As String) As Boolean
+    Public Function DeleteStationConfig(ByVal Name As String) As Boolean
 
         If Not DataBaseOpen() Then Return False
 
@@ -151,7 +154,7 @@ Public Class DBManager
                                   DbStrop(TagObs.TagId, 0, True)}
             Dim PackData() As String = PackArgs
 
-            Dim TagGeneric As AWC96 = TryCast(TagObs.TagData, AWC96)
+            Dim TagGeneric As AWC96 = TryCast(TagObs.Tag, AWC96)
             Dim PackData2(), PackData3(), PackedData2() As String
             If TagGeneric IsNot Nothing Then
                 PackData2 = New String() {
@@ -217,7 +220,7 @@ Public Class DBManager
             Dim Cmd As String = String.Format("INSERT INTO Stations(Name,Description,Location,StationAlias) VALUES('{0}','{1}','{2}','{3}');",
                                               DbText(StnInfo.Name, 0),
                                               DbText(StnInfo.Description, 0),
-                                              DbText(StnInfo.Location, 0),
+                                              DbText(StnInfo.IPAddress, 0),
                                               DbText(StnInfo.StationAlias, 0))
 
             Return ExecNonQuery(Me, Cmd) = 1
@@ -249,6 +252,12 @@ Public Class DBManager
 #Region "Stations Error Methods"
     Private Sub LogError(ByVal Command As String)
         LogError("InsertStation", Command)
+    End Sub
+    Private Sub logTagObservation(TagObs As TagObservation)
+        LogError("TagObservations", TagObs.ToString())
+    End Sub
+    Private Sub logSqlCommand(line As String)
+        LogError("SqlCommands", line)
     End Sub
     Private Sub LogError(ByVal LogName As String, ByVal Text As String)
         Try

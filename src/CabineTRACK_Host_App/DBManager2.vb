@@ -11,15 +11,34 @@ Public Class DBManager2
 
 #Region "Declarations"
 
-    Private poDBLog_Enabled As Boolean = Config.CONFIG_ENABLE_DB_LOGS
-    Private ReadOnly psDBLogFolder As String = System.IO.Path.Combine(Config.GetConfigFileDir, "DbLogs")
+    Private poDBLog_Enabled As Boolean = False
+    Private ReadOnly psDBLogFolder As String = System.IO.Path.Combine(Global.App.Singletons.ConnectionStrings.GetLocalDataPath(), "DbLogs")
     Private Shared moDBManagerInstance As New DBManager2
+
+    ' Tables of the export database and their columns.
+    Private Const RFID_EXPORTS_VIEW As String = "RFIDExports"
+    Private Const RUN_VERIFICATION_VIEW As String = "RunVerification"
+    Private Const COL_WAREHOUSE As String = "Warehouse"
+    Private Const COL_RUN_NUMBER As String = "RunNumber"
+    Private Const COL_ITEM_NUMBER As String = "ItemNumber"
+    Private Const COL_TAG_ID As String = "TagId"
+    Private Const COL_DATE As String = "ExportDate"
+    Private Const COL_TIME As String = "ExportTime"
+    Private Const COL_STATUS_TYPE As String = "StatusType"
+    Private Const COL_R2RSN As String = "R2RSN"
+    Private Const COL_CREATE_DATE As String = "CreateDate"
+    Private Const COL_CREATE_TIME As String = "CreateTime"
+    Private Const COL_RUN_QTY As String = "RunQty"
+    Private Const COL_NUMBER_GOOD As String = "NumberGood"
+    Private Const COL_NUMBER_BAD As String = "NumberBad"
+    Private Const COL_CREATE_USER As String = "CreateUser"
 
 #End Region
 
 #Region "Constructors"
 
     Protected Sub New()
+        MyBase.New(My.Settings.RFIDExportSqlConnectionString)
     End Sub
 
 #End Region
@@ -39,10 +58,10 @@ Public Class DBManager2
     ''' Inserts a new record in table RFIDExports.
     ''' </summary>
     <MethodImpl(MethodImplOptions.Synchronized)> _
-    Public Overloads Function InsertRFIDExportRecord(ByVal RFIDExport As RFIDExportRecord) As Boolean
+    Public Overloads Function InsertTagObservation(ByVal RFIDExport As RFIDExportRecord) As Boolean
         If RFIDExport Is Nothing Then Return False
 
-        If Date.Now.Subtract(LastRFIDExportRecordSelectCallDuration).Seconds >= Config.CONFIG_WARN_SEC_BEFORE_DB_COMMAND_TIMEOUT Then
+        If Date.Now.Subtract(RFIDExport.TimeStamp).Days >= 30 Then
             LogRFIDExportWarning(RFIDExport)
         End If
 
@@ -87,7 +106,7 @@ Public Class DBManager2
 
     'Purpose:   Inserts a new record in the RunVerification table.
     <MethodImpl(MethodImplOptions.Synchronized)> _
-    Public Overloads Function InsertRunVerificationRecord(ByVal RunVer As RenleTro.CabineTRACK.CWS.RunVerification) As Boolean
+    Public Overloads Function InsertRunVerification(ByVal RunVer As RenleTro.CabineTRACK.CWS.RunVerification) As Boolean
         If RunVer Is Nothing Then Return False
 
         Dim bInserted As Boolean = False
@@ -99,7 +118,7 @@ Public Class DBManager2
                      fncAddSingleQuotes(RunVer.RunNumber), _
                      fncAddDateQuotes(RunVer.CreateDate, "MM/dd/yyyy"), _
                      fncAddDateQuotes(RunVer.CreateDate, "HH:mm:ss"), _
-                     RunVer.RunQty, RunVer.NumberGood, RunVer.NumberBad, RunVer.CreateUser}
+                     RunVer.RunQty, RunVer.NumberGood, RunVer.NumberBad, fncAddSingleQuotes(RunVer.CreateUser)}
 
 
             sState = LIB_fncAddInsertStatement(RUN_VERIFICATION_VIEW, _
@@ -126,7 +145,7 @@ Public Class DBManager2
 
     'Purpose:   Updates Run Verification Record
     <MethodImpl(MethodImplOptions.Synchronized)> _
-    Public Overloads Function UpdateRunVerificationRecord(ByVal RunVer As RunVerification) As Boolean
+    Public Overloads Function UpdateRunVerification(ByVal RunVer As RunVerification) As Boolean
         If RunVer Is Nothing Then Return False
 
         Dim bSuccess As Boolean = False
@@ -138,7 +157,7 @@ Public Class DBManager2
                        COL_RUN_QTY, COL_NUMBER_GOOD, COL_NUMBER_BAD, COL_CREATE_USER}, _
                       {fncAddSingleQuotes(RunVer.Warehouse), fncAddSingleQuotes(RunVer.RunNumber), fncAddDateQuotes(RunVer.CreateDate, "MM/dd/yyyy"), _
                        fncAddDateQuotes(RunVer.CreateDate, "HH:mm:ss"), _
-                       RunVer.RunQty, RunVer.NumberGood, RunVer.NumberBad, RunVer.CreateUser})
+                       RunVer.RunQty, RunVer.NumberGood, RunVer.NumberBad, fncAddSingleQuotes(RunVer.CreateUser)})
 
             If ConAlreadyInitialized() Then
                 If NonQuery_CONDITIONAL_INSERT(sUpdate) = RecordStateChangeStatus.RECORD_EDITED Then bSuccess = True

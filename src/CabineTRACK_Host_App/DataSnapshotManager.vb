@@ -36,6 +36,13 @@ Public Class DataSnapshotManager
    ''' Written only by GetTableSnapshots and read by other threads without the lock.
    ''' </summary>
    Protected mCopyingTables As Boolean = False
+
+   ''' <summary>
+   ''' Seconds between timed copies, before the retry after a failed copy, and between purges.
+   ''' </summary>
+   Protected Const DataSnapshotHostToSqlPeriodSecs As Double = 300.0
+   Protected Const DataSnapshotHostErrRetrySecs As Double = 30.0
+   Protected Const RemoveExprdRecsFromSqlPeriodSecs As Double = 3600.0
 #End Region
 
    Public Sub New(ByVal SrcOdbcConnStr As String, ByVal DstSqlConnStr As String, _
@@ -447,6 +454,53 @@ Public Class DataSnapshotManager
       Param.Value = If(Value Is Nothing, CType(DBNull.Value, Object), Value)
       Command.Parameters.Add(Param)
    End Sub
+
+   ''' <summary>
+   ''' Sets the statement the command runs; the commands are reused row after row, so each call
+   ''' replaces the previous statement.
+   ''' </summary>
+   Private Shared Sub AppendCommandText(ByVal Command As IDbCommand, ByVal CommandText As String)
+      Command.CommandText = CommandText
+   End Sub
+
+   ''' <summary>
+   ''' Source values: DBNull (or Nothing) gives Nothing.
+   ''' </summary>
+   Private Shared Function ConvertToString(ByVal Value As Object) As String
+      If Value Is Nothing OrElse IsDBNull(Value) Then Return Nothing
+      Return CStr(Value)
+   End Function
+
+   Private Shared Function ConvertToNullableInt32(ByVal Value As Object) As Integer?
+      If Value Is Nothing OrElse IsDBNull(Value) Then Return Nothing
+      Return CInt(Value)
+   End Function
+
+   Private Shared Function ConvertToNullableDouble(ByVal Value As Object) As Double?
+      If Value Is Nothing OrElse IsDBNull(Value) Then Return Nothing
+      Return CDbl(Value)
+   End Function
+
+   ''' <summary>
+   ''' Statement text for a number: NULL when there is no value, invariant culture otherwise.
+   ''' </summary>
+   Private Shared Function ConvertToNullOrInt(ByVal Value As Integer?) As String
+      If Not Value.HasValue Then Return "NULL"
+      Return Value.Value.ToString(Globalization.CultureInfo.InvariantCulture)
+   End Function
+
+   Private Shared Function ConvertToNullOrDouble(ByVal Value As Double?) As String
+      If Not Value.HasValue Then Return "NULL"
+      Return Value.Value.ToString("R", Globalization.CultureInfo.InvariantCulture)
+   End Function
+
+   ''' <summary>
+   ''' Statement text for a string: NULL for Nothing, otherwise quoted with inner quotes doubled.
+   ''' </summary>
+   Private Shared Function ConvertToQuotedString(ByVal Value As String) As String
+      If Value Is Nothing Then Return "NULL"
+      Return "'" & Value.Replace("'", "''") & "'"
+   End Function
 
    ''' <summary>
    ''' Holds one buffered source row; the property names differ from the source column names, and

@@ -40,7 +40,7 @@ Namespace CabineTRACK_Host_App
 
         Public Shared ReadOnly Property IsEnabled As Boolean
             Get
-                Return CTResources.EmailEnabled
+                Return My.Settings.Email_Enabled
             End Get
         End Property
 
@@ -49,10 +49,10 @@ Namespace CabineTRACK_Host_App
             If String.IsNullOrEmpty(Body) Then Return False
 
             Try
-                Dim mailJob As MailJob = New MailJob(CTResources.EmailHost,
-                                                     CTResources.EmailFrom,
-                                                     CTResources.EmailTo,
-                                                     CTResources.EmailSubject,
+                Dim mailJob As MailJob = New MailJob(My.Settings.Email_SMTPServerName,
+                                                     My.Settings.Email_FromAddress,
+                                                     My.Settings.Email_ToAddress,
+                                                     My.Settings.Email_Subject,
                                                      Body)
 
                 Dim b As Boolean = ThreadPool.QueueUserWorkItem(AddressOf mailer_proc, mailJob)

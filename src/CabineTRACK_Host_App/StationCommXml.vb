@@ -21,7 +21,7 @@ Public Class StationCommXml
   Public Overrides ReadOnly Property IsConnected As Boolean
     Get
       If mXmlComm IsNot Nothing Then
-        Return mXmlComm.Connected
+        Return mXmlComm.IsConnected
       End If
       Return False
     End Get
@@ -57,8 +57,8 @@ Public Class StationCommXml
     ' are not reported are still acknowledged.
     SendAck(RxPkt.SeqNum)
 
-    ' Only ID_NR packets are passed on as DataReceived.
-    If Not RxPkt.Type = "ID_NR" Then Return
+    ' Only data packets, whose type is empty, are passed on as DataReceived.
+    If Not RxPkt.Type = "" Then Return
 
     OnDataReceived(RxPkt.Payload)
   End Sub

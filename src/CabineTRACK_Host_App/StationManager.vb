@@ -1,5 +1,6 @@
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Text
 Imports System.Threading
 Imports RenleTro.Threading
 Imports RenleTro.Logger
@@ -10,6 +11,7 @@ Imports RenleTro.CabineTRACK.AWC
 Imports RenleTro.CabineTRACK.CWS
 Imports RenleTro.Data
 Imports RenleTro.NAAP
+Imports App.Singletons
 
 Namespace CabineTRACK_Host_App
 ''' <summary>
@@ -17,7 +19,7 @@ Namespace CabineTRACK_Host_App
 ''' the list through LookupStationByIPAddress, which is why every pass over mStnInfoList outside
 ''' startup holds SyncLock on it.
 ''' </summary>
-Partial Public Class StationManager
+Public Class StationManager
   Inherits ThreadManager
 
   ''' <summary>
@@ -94,8 +96,8 @@ Partial Public Class StationManager
 
   Protected Sub InitManager()
     ' Initialize globals.
-    mDBMgr = New DBManager
-    mDBMgr2 = New DBManager2
+    mDBMgr = DBManager.GetInstance()
+    mDBMgr2 = DBManager2.GetInstance()
 
     ' Log the event.
     Logger.LogEvent(7001, "Station Manager Thread initializing...")
@@ -276,7 +278,7 @@ Partial Public Class StationManager
     ' Pull the station configs from the database.
     Try
       ' Get a list of potential station configs...
-      Dim StnCfgs As List(Of StationConfig) = mDBMgr.LoadAllConfigStations()
+      Dim StnCfgs As List(Of StationConfig) = mDBMgr.GetAllStationConfigs()
 
       ' Initialize our station info list.
       mStnInfoList = New List(Of StationInfo)
@@ -307,7 +309,7 @@ Partial Public Class StationManager
     Try
       SyncLock mStnInfoList
         ' Get a list of current config stations...
-        Dim StnCfgs As List(Of StationConfig) = mDBMgr.LoadAllConfigStations()
+        Dim StnCfgs As List(Of StationConfig) = mDBMgr.GetAllStationConfigs()
 
         ' Get a list of stations to delete...
         Dim StnInfoList As New List(Of StationInfo)
@@ -611,7 +613,7 @@ Partial Public Class StationManager
       ' Check to see if the database is disabled/enabled...
       If mDBMgr IsNot Nothing Then
         ' Look for connectivity.
-        VerifyDatabaseConnection("DB", mDBMgr, LoadDBEnable, DBAvailable, DBLastConnectTime)
+        VerifyDatabaseConnection("DB", mDBMgr, Global.App.Singletons.ConnectionStrings.GetDefaultConnectionString(), DBAvailable, DBLastConnectTime)
       End If
 
       ' Do we have to log the observation?
@@ -637,7 +639,7 @@ Partial Public Class StationManager
 
       ' Check to see if the database is disabled/enabled...
       If mDBMgr2 IsNot Nothing Then
-        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, LoadDBEnable2, DBAvailable2, DBLastConnectTime2)
+        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable2, DBLastConnectTime2)
       End If
 
       ' Take care of our observation.
@@ -670,7 +672,7 @@ Partial Public Class StationManager
 
       ' Check to see if the database is disabled/enabled...
       If mDBMgr2 IsNot Nothing Then
-        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, LoadDBEnable2, DBAvailable, DBLastConnectTime)
+        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable, DBLastConnectTime)
       End If
 
       ' Do we have to log the observation?
@@ -881,6 +883,74 @@ Partial Public Class StationManager
         LogStr = String.Concat("Station connection to reader lost: ", StnStatusEvent.StnConfig.Name)
       End If
       Logger.LogEvent(7088, LogStr)
+    End If
+  End Sub
+
+  Private Function GetReadLocation(ByVal TagObs As TagObservation) As String
+    ' The text is appended before Substring so a short station name does not make Substring
+    ' throw.
+    Dim StnName As String = (TagObs.StationName & StringTable.ReadString(18420)).Substring(EmbeddedBytes.ReadInt(6092), EmbeddedBytes.ReadInt(6096))
+    ' Mod keeps the reader id and antenna within a fixed range before they are appended to the
+    ' location text.
+    Dim ReaderStr As String = (TagObs.ReaderId Mod EmbeddedBytes.ReadInt(6100)).ToString
+
+    Return StnName & ReaderStr & (TagObs.Antenna Mod EmbeddedBytes.ReadInt(6104)).ToString
+  End Function
+
+  ''' <summary>
+  ''' Reconnects only when more seconds than the stored threshold have passed since LastAttempt.
+  ''' LastAttempt starts at DateTime.MinValue, so the first check always tries. The lost, restored
+  ''' and failed messages are only written when the connection was previously up.
+  ''' </summary>
+  Private Function CheckDBConnection(ByVal DBDescription As String, ByVal DBConn As SqlConnectionManager, ByVal ConnStr As String, ByRef WasConnected As Boolean, ByRef LastAttempt As DateTime) As Boolean
+    If Not DBConn.IsConnected Then
+      If WasConnected Then
+        Log.Write(CType(EmbeddedBytes.ReadInt(6108), LogLevel), StringTable.ReadString(18437), DBDescription)
+      End If
+
+      Dim TimeSinceLastAttempt As TimeSpan = DateTime.Now.Subtract(LastAttempt)
+
+      If TimeSinceLastAttempt.TotalSeconds > EmbeddedBytes.ReadDouble(6120) Then
+        DBConn.Connect(ConnStr, EmbeddedBytes.ReadInt(6128))
+
+        Dim Connected As Boolean = DBConn.IsConnected
+
+        If WasConnected Then
+          If Connected Then
+            Log.Write(CType(EmbeddedBytes.ReadInt(6132), LogLevel), StringTable.ReadString(18546), DBDescription)
+          Else
+            Log.Write(CType(EmbeddedBytes.ReadInt(6144), LogLevel), StringTable.ReadString(18631), DBDescription)
+          End If
+        End If
+
+        WasConnected = Connected
+        LastAttempt = DateTime.Now
+      End If
+    Else
+      WasConnected = EmbeddedBytes.ReadInt(6156) <> 0
+    End If
+  End Function
+
+  Protected Sub SendStatusChangedEmail(ByVal StnStatusEvent As StationStatusEvent)
+    ' Nothing is built when notification is disabled. The send result is not acted on.
+    If EmailSender.IsEnabled Then
+      Dim Body As StringBuilder = New StringBuilder
+
+      Body.AppendLine(StringTable.ReadString(19344))
+      Body.AppendLine()
+      Body.AppendLine(StringTable.ReadString(19419) & StnStatusEvent.StnConfig.Name)
+      Body.AppendLine(StringTable.ReadString(19458) & StnStatusEvent.StnConfig.Description)
+      Body.AppendLine()
+      ' Each line starts with a marker chosen by whether that flag changed, followed by the
+      ' new state.
+      Body.AppendLine(DirectCast(IIf(StnStatusEvent.IsOnLineChanged, StringTable.ReadString(19497), StringTable.ReadString(19500)), String) & StringTable.ReadString(19503) & DirectCast(IIf(StnStatusEvent.NewStatus.IsOnLine, StringTable.ReadString(10774), StringTable.ReadString(19540)), String))
+      Body.AppendLine(DirectCast(IIf(StnStatusEvent.IsEnabledChanged, StringTable.ReadString(19497), StringTable.ReadString(19500)), String) & StringTable.ReadString(19565) & DirectCast(IIf(StnStatusEvent.NewStatus.IsEnabled, StringTable.ReadString(7025), StringTable.ReadString(19602)), String))
+      Body.AppendLine(DirectCast(IIf(StnStatusEvent.IsRunningChanged, StringTable.ReadString(19497), StringTable.ReadString(19500)), String) & StringTable.ReadString(19627) & DirectCast(IIf(StnStatusEvent.NewStatus.IsRunning, StringTable.ReadString(10823), StringTable.ReadString(19664)), String))
+      Body.AppendLine(DirectCast(IIf(StnStatusEvent.ReaderOnLineChanged, StringTable.ReadString(19497), StringTable.ReadString(19500)), String) & StringTable.ReadString(19689) & DirectCast(IIf(StnStatusEvent.NewStatus.ReaderIsOnLine, StringTable.ReadString(10774), StringTable.ReadString(19540)), String))
+      Body.AppendLine()
+      Body.AppendLine(DateTime.Now.ToString)
+
+      Dim Sent As Boolean = EmailSender.SendNotification(Body.ToString)
     End If
   End Sub
 

@@ -16,6 +16,7 @@ Namespace CabineTRACK_Host_App
         Public Event StationStatusChanged As StationManager.StationStatusChangedDelegate
 
         Protected _stationManager As StationManager
+        Protected _dataSnapshotManager As DataSnapshotManager
 
         ''' <summary>
         ''' Created once, when the class is first used; the protected constructor leaves GetInstance
@@ -72,12 +73,17 @@ Namespace CabineTRACK_Host_App
             AddHandler _stationManager.StationStatusChanged, AddressOf mStnMgr_StationStatusChanged
             _stationManager.Startup()
 
+            ' The snapshot copy runs beside the station manager, on the snapshot settings.
+            _dataSnapshotManager = New DataSnapshotManager(My.Settings.SnapshotSrcSqlConnectionString, My.Settings.SnapshotDstSqlConnectionString, App.Configuration.SnapshotTableNames.Split(","c).ToList())
+            _dataSnapshotManager.Startup()
+
         End Sub
 
         Protected Sub ShutdownManager()
             Log(LogLevel.Info, "Shutting down the System Manager")
 
             _stationManager.Shutdown()
+            _dataSnapshotManager.Shutdown()
             ' thresult is not checked, so shutdown goes on whether or not the join succeeds.
             Dim thresult As Boolean = _stationManager.JoinThread(200)
 

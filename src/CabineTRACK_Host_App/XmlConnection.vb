@@ -5,6 +5,7 @@ Imports System.Text
 Imports System.Threading
 Imports RenleTro.Logger
 Imports RenleTro.Threading
+Imports L = RenleTro.Logger.Logger
 
 Namespace CabineTRACK_Host_App
     Public Class XmlConnection
@@ -145,7 +146,7 @@ Namespace CabineTRACK_Host_App
                         mTxPingTimer = New StartStopTimer(New TimerCallback(AddressOf TxPing), TimeSpan.FromMilliseconds(1000.0))
 
                         Try
-                            Call mTxPingTimer.TimerStop() ' Construct and also stop
+                            Call mTxPingTimer.Stop() ' Construct and also stop
 
                             ' Read data from socket until we're no longer connected, which includes when we're shutting down
                             Do While (mSocket.Connected())
@@ -221,7 +222,7 @@ Namespace CabineTRACK_Host_App
                 BytesSent = mSocket.Send(Buffer, Offset, Size, SocketFlags.None, mSendSocketError)
             End If
 
-            mTxPingTimer.TimerSet()
+            mTxPingTimer.Reset()
         End Sub
 
         Protected Sub ProcessRxData(RxData() As Byte, Count As Integer)

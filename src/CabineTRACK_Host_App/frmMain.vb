@@ -21,7 +21,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private _featureEnabled As Boolean = Global.App.Singletons.EmbeddedBytes.ReadInt(3936) <> 0
     Private _sysTrayManager As MinToSysTrayMgr
-    Private _dbManager As DBMgr.DBManager
+    Private _dbManager As DBManager
     Private _stations As List(Of StationConfig)
     Private _systemManager As SystemManager
 

@@ -415,7 +415,6 @@ Partial Class frmOptions
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
-        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "frmOptions"
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -457,5 +456,13 @@ Partial Class frmOptions
     Friend WithEvents txtSnapshotSrcConnStr As TextBox
     Friend WithEvents btnTestSnapshotSrcConnStr As Button
     Friend WithEvents pnlSnapShotExportDB As Panel
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents lblDbNoteLabel As Label
+    Friend WithEvents lblDbNoteText As Label
+    Friend WithEvents lblOptionName As Label
+    Friend WithEvents btnOK As Button
+    Friend WithEvents btnCancel As Button
+    Friend WithEvents lblSeparator As Label
 End Class
 End Namespace

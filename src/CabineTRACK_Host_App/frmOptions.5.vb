@@ -18,9 +18,6 @@ Public Class frmOptions
         ' initialise the controls from the saved options
         Call InitialiseControls()
 
-        ' the email notification options are not offered in the tree
-        tvwOptions.Nodes.RemoveByKey("tvn" & pnlEmailNotification.Name.Substring(3))
-
         ' hide all the option panels until one is selected
         For Each ctrlPanel As Control In Me.pnlOptions.Controls
             ' Every option panel fills pnlOptions and they overlap, so all must start hidden.
@@ -141,6 +138,9 @@ Public Class frmOptions
         Me.txtFromAddress.Text = COptions.GetInstance.FromAddress.Trim()
         Me.txtToAddress.Text = COptions.GetInstance.ToAddress.Trim()
         Me.txtSubject.Text = COptions.GetInstance.EmailSubject.Trim()
+        Me.txtRFIDExportDbConnStr.Text = My.Settings.RFIDExportSqlConnectionString
+        Me.txtSnapshotSrcConnStr.Text = My.Settings.SnapshotSrcSqlConnectionString
+        Me.txtSnapshotDstConnStr.Text = My.Settings.SnapshotDstSqlConnectionString
 
         ' Setting Checked above raises CheckedChanged only when the value changes. This call also
         ' covers the case where it stayed the same.
@@ -184,6 +184,9 @@ Public Class frmOptions
         COptions.GetInstance.FromAddress = Me.txtFromAddress.Text.Trim()
         COptions.GetInstance.ToAddress = Me.txtToAddress.Text.Trim()
         COptions.GetInstance.EmailSubject = Me.txtSubject.Text.Trim()
+        My.Settings.RFIDExportSqlConnectionString = Me.txtRFIDExportDbConnStr.Text.Trim()
+        My.Settings.SnapshotSrcSqlConnectionString = Me.txtSnapshotSrcConnStr.Text.Trim()
+        My.Settings.SnapshotDstSqlConnectionString = Me.txtSnapshotDstConnStr.Text.Trim()
         COptions.GetInstance.Save()
     End Sub
 
@@ -306,6 +309,32 @@ Public Class frmOptions
             End If
         End If
     End Sub
+
+    '-----------------------------------------------------------------------------------------
+    ' frmOptions::FindControlByName
+    '
+    ' PURPOSE: Find a control by name among the children of a control, at any depth.
+    '-----------------------------------------------------------------------------------------
+    Private Function FindControlByName(topLevelControl As Control, name As String) As Control
+
+        ' Direct children are searched before any nested level, so a shallower match wins; the top
+        ' control itself is never compared.
+        For Each c As Control In topLevelControl.Controls
+
+            If c.Name = name Then Return c
+
+        Next
+
+        For Each c As Control In topLevelControl.Controls
+
+            Dim temp As Control = FindControlByName(c, name)
+            If temp IsNot Nothing Then Return temp
+
+        Next
+
+        Return Nothing
+
+    End Function
 #End Region
 End Class
 End Namespace

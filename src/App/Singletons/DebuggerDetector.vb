@@ -188,7 +188,7 @@ Friend NotInheritable Class DebuggerDetector
     Friend Shared Function IsDebuggerAttached() As Boolean
         Try
             ' A Mono runtime is also reported as True, so none of the later checks run there.
-            If Utils.GetMonoRuntime() Then
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
                 Return True
             End If
 
