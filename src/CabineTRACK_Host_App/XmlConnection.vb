@@ -5,7 +5,6 @@ Imports System.Text
 Imports System.Threading
 Imports RenleTro.Logger
 Imports RenleTro.Threading
-Imports L = RenleTro.Logger.Logger
 
 Namespace CabineTRACK_Host_App
     Public Class XmlConnection

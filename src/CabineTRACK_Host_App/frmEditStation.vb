@@ -170,7 +170,7 @@ Public Class frmEditStation
 
                 Dim confirm As DialogResult =
                             MessageBox.Show(
-                                String.Format("IP Address '{0}' already exists in Station '{1}'" & vbNewLine & vbNewLine & "Please select a new address.", address, stn),
+                                String.Format("IP Address '{0}' already exists in Station '{1}'" & vbNewLine & vbNewLine & "Please select a new address.", address, existingStation.Name),
                                 "Verify change station",
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Exclamation)

@@ -178,7 +178,7 @@ Public Class frmEditStations
         'Display all configured stations in the form
         Dim colStationConfig As List(Of StationConfig) = mridDB.GetAllStationConfigs
         'Get the saved view order of the stations
-        Dim strStationList As String = My.Settings.StationViewOrder
+        Dim strStationList As String = App.Configuration.StationViewOrder
 
         ' The saved order is one station name per line. RemoveEmptyEntries makes an empty setting
         ' an empty list, so every station is then added below in database order. For example,
@@ -278,7 +278,7 @@ Public Class frmEditStations
 
         Using objEditStation As frmEditStation = New frmEditStation(objStation, mridDB.GetAllStationConfigs)
             If objEditStation.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                objStation = objEditStation.GetStation
+                objStation = objEditStation.StnConfig
 
                 ' The row is changed only if the database update succeeds. On failure the list
                 ' keeps its old values.
@@ -329,7 +329,7 @@ Public Class frmEditStations
 
             If objFrmEditStation.DialogResult = Windows.Forms.DialogResult.OK Then
 
-                Dim objStation As StationConfig = objFrmEditStation.GetStation
+                Dim objStation As StationConfig = objFrmEditStation.StnConfig
                 ' The new station takes the next position. With 4 rows it gets view order 4 and is
                 ' inserted at index 4.
                 Dim intViewOrder As Integer = lvwStations.Items.Count
@@ -502,8 +502,9 @@ Public Class frmEditStations
 
         ' The setting is written, and the flag raised, only when the order differs from the saved
         ' one.
-        If strStationOrder <> My.Settings.StationViewOrder Then
-            My.Settings.StationViewOrder = strStationOrder
+        If strStationOrder <> App.Configuration.StationViewOrder Then
+            App.Configuration.StationViewOrder = strStationOrder
+            blnSuccess = App.Configuration.Write()
             mblnStnViewOrderChanged = True
         End If
 

@@ -1,4 +1,5 @@
 Imports RenleTro
+Imports RenleTro.Logger
 Imports RenleTro.Logger.Loggers
 Imports RenleTro.CabineTRACK.CALVENEX
 Imports RenleTro.CabineTRACK.Lordezo
@@ -138,14 +139,14 @@ Partial Public Class frmMain
         Using newFrm As frmEditStations = New frmEditStations()
             Dim result = newFrm.ShowDialog()
             ' Flags are read after ShowDialog returns and before the Using block disposes the
-            ' dialog. The stations are reloaded only when default cards were made.
-            If newFrm.MakeDefaultCPTCardsClicked Then
+            ' dialog. The list is re-ordered only when closing saved a new view order.
+            If newFrm.StnViewOrderChanged Then
                 LoadStationsFromConfig()
             End If
-            ' Antennas are cycled only when the dialog reports it, and after any station reload
-            ' above.
-            If newFrm.ManageStationAntennaCycled Then
-                _systemManager.CycleAntennas()
+            ' The station manager reloads its list only when a station was added, edited or
+            ' deleted, and its events then update this list.
+            If newFrm.StnConfigChanged Then
+                _systemManager.UpdateStationList()
             End If
         End Using
     End Sub
