@@ -158,6 +158,9 @@ Namespace CabineTRACK_Host_App
                                                 L.Log(LogLevel.Warning, "RX Data length is less than zero!")
 
                                             Case 0
+                                                ' The station closed its end: stop reading, so SocketClosed is raised.
+                                                mSocket.Close()
+                                                Exit Do
 
                                             Case Else
                                                 ProcessRxData(mRxData, BytesRead)

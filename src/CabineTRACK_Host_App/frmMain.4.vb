@@ -110,7 +110,7 @@ Partial Public Class frmMain
 
 #End Region
 
-    Private Shared Sub ApplySubItemStyle(ByVal Item As ListViewItem.ListViewSubItem, ByVal Value As String, ByVal Background As Color, ByVal Foreground As Color)
+    Private Shared Sub ApplySubItemStyle(ByVal Item As ListViewItem.ListViewSubItem, ByVal Value As String, ByVal Foreground As Color, ByVal Background As Color)
         Item.Text = Value
         Item.BackColor = Background
         Item.ForeColor = Foreground

@@ -13,6 +13,8 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
+Imports RenleTro.NAAP
+Imports RenleTro.NAAP.CabineTRACK
 
 Module Program
 
@@ -75,6 +77,26 @@ Module Program
             Next
             Thread.Sleep(hold * 1000)
         End Using
+        Console.WriteLine("closed")
+        Return 0
+    End Function
+
+    Private Function RunNaap(local As IPEndPoint, remote As IPEndPoint, messages As List(Of String), hold As Integer) As Integer
+        Dim session As Session = Session.Connect(local.Address, remote.Address, remote.Port)
+        Console.WriteLine("connected from {0} to {1}", local.Address, remote)
+        Dim channel As Channel = session.StartChannel(NAAPv2Plugin.CabineTrackChannelType)
+        AddHandler channel.MSGReceived, Sub(c, m) Console.WriteLine("recv: {0}", m.Payload)
+        For Each msg As String In messages
+            If msg.StartsWith("wait:") Then
+                Thread.Sleep(CInt(msg.Substring(5)))
+                Continue For
+            End If
+            channel.SendMSG(msg, Nothing)
+            Console.WriteLine("sent: {0}", msg)
+            Thread.Sleep(200)
+        Next
+        Thread.Sleep(hold * 1000)
+        session.Close()
         Console.WriteLine("closed")
         Return 0
     End Function
