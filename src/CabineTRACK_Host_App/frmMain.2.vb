@@ -328,6 +328,8 @@ Partial Public Class frmMain
         ' Initialize the connection to the database
         _dbManager = DBManager.GetInstance()
         _dbManager.OpenDatabase(ConnectionStrings.GetDefaultConnectionString(), 30)
+        ' From here on the program's events are also written to the database's LogEvents table.
+        If Not TypeOf Logger.NALog Is DBEventLogger Then Logger.NALog = New DBEventLogger(Logger.NALog)
 
         ' The label shows the outcome either way, so a failed open is visible even though nothing
         ' below runs.
