@@ -79,7 +79,7 @@ Public Module TestEnvironment
     Public Function EnsureSmtpServer() As String
         If _mailLog Is Nothing Then
             _mailLog = Path.Combine(NewTempFolder(), "mail.log")
-            StartProcess("python3", "-u -m aiosmtpd -n -d -l 127.0.0.1:25", "", _mailLog)
+            StartProcess("/usr/bin/python3", "-u -m aiosmtpd -n -d -l 127.0.0.1:25", "", _mailLog)
             Thread.Sleep(1500)
         End If
         Return _mailLog

@@ -42,7 +42,7 @@ Public Class DBManager
                     While Resultset.Read
                         Dim NewStn As New StationConfig
                         Try
-                            NewStn.Name = DbStropAlphaDash(CStr(Resultset("Name")), "-_", False)
+                            NewStn.Name = DbStropAlphaDash(CStr(Resultset("Name")), "-_ ", False)
                             NewStn.Description = DbStropAlphaDash(CStr(Resultset("Description")), "", False)
                             NewStn.IPAddress = DbStropAlphaDash(CStr(Resultset("Location")), ".-_ ", False)
                             NewStn.StationAlias = DbStropAlphaDash(CStr(Resultset("StationAlias")), Nothing, False)

@@ -29,7 +29,7 @@ Namespace CabineTRACK_Host_App
 
             Protected Friend Function CreateSmtpClient() As SmtpClient
                 Dim clnt As New SmtpClient(Me.SmtpHost)
-                clnt.UseDefaultCredentials = True
+                clnt.Credentials = Net.CredentialCache.DefaultNetworkCredentials
                 Return clnt
             End Function
 

@@ -267,7 +267,7 @@ Public Class frmOptions
                 Dim smtp As New SmtpClient(smtpServer)
 
                 ' This sends the logon credentials of the Windows user running the host.
-                smtp.UseDefaultCredentials = True
+                smtp.Credentials = Net.CredentialCache.DefaultNetworkCredentials
                 smtp.Send(message)
             End Using
 
