@@ -4,6 +4,7 @@ Imports System.Text
 Imports App.Singletons
 Imports CabineTRACK_Host_App
 Imports RenleTro.NAAP
+Imports RenleTro.NAAP.CabineTRACK
 
 ''' <summary>
 ''' Station connections through StationManager's own listeners: XML over TCP on ListenPort+1 and NAAP

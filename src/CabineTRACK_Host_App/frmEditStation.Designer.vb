@@ -158,8 +158,8 @@ Partial Class frmEditStation
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New System.Drawing.Size(312, 303)
         Me.ControlBox = False
-        Me.Controls.Add(Me.pnlAliasName)
         Me.Controls.Add(Me.cbEnableStationAlias)
+        Me.Controls.Add(Me.pnlAliasName)
         Me.Controls.Add(Me.lblName)
         Me.Controls.Add(Me.txtName)
         Me.Controls.Add(Me.lblDescription)

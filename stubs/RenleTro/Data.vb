@@ -19,7 +19,6 @@ Namespace RenleTro.Data
 
         Private ReadOnly mLock As New Object
         Private mConnection As DbConnection
-        Private mConnecting As Integer
 
         Public Property ConnectionString As String
 
@@ -78,23 +77,12 @@ Namespace RenleTro.Data
         End Property
 
         ''' <summary>
-        ''' True while the connection is open or being opened. When it is neither, this starts opening
-        ''' it on a pool thread and reports True; False only when there is no connection string.
+        ''' True while the connection is open; when it is not, this tries to open it now and reports
+        ''' whether that worked (False also when there is no connection string).
         ''' </summary>
         Public ReadOnly Property IsConnectedOrConnecting As Boolean
             Get
-                If IsConnected OrElse Volatile.Read(mConnecting) = 1 Then Return True
-                If String.IsNullOrEmpty(ConnectionString) Then Return False
-                If Interlocked.Exchange(mConnecting, 1) = 0 Then
-                    ThreadPool.QueueUserWorkItem(Sub(State As Object)
-                                                     Try
-                                                         Open()
-                                                     Finally
-                                                         Volatile.Write(mConnecting, 0)
-                                                     End Try
-                                                 End Sub)
-                End If
-                Return True
+                Return IsConnected OrElse Open()
             End Get
         End Property
 

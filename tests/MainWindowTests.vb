@@ -1,0 +1,207 @@
+Imports System.Reflection
+Imports System.Threading.Tasks
+Imports CabineTRACK_Host_App
+
+''' <summary>
+''' Driving the program's forms from a test: a dialog or message box is answered from a timer on the
+''' UI thread once it opens, and work that reaches a window through Invoke is waited for while the UI
+''' thread pumps its messages.
+''' </summary>
+Friend Module FormDriver
+
+    ''' <summary>Runs answer on the next window that opens (dialog or message box), on the UI thread.</summary>
+    Public Sub OnNextWindow(answer As Action(Of Form))
+        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim giveUp As Date = Date.Now.AddSeconds(20)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso Not before.Contains(x))
+                               If f Is Nothing AndAlso Date.Now < giveUp Then Return
+                               t.Dispose()
+                               If f IsNot Nothing Then f.BeginInvoke(answer, f)
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm keeps it in msgbox_text).</summary>
+    Public Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+    End Function
+
+    Public Function Pump(condition As Func(Of Boolean), Optional milliseconds As Integer = 10000) As Boolean
+        Return WaitFor(Function()
+                           Application.DoEvents()
+                           Return condition()
+                       End Function, milliseconds)
+    End Function
+
+    Public Function PrivateField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    ''' <summary>Replaces the Stations rows with the given (name, IP address) pairs.</summary>
+    Public Sub SetStations(ParamArray stations As String())
+        ExecuteSql("DELETE FROM Stations")
+        For i As Integer = 0 To stations.Length - 1 Step 2
+            ExecuteSql(String.Format("INSERT INTO Stations(Name,Description,Location) VALUES('{0}','{0} desc','{1}')", stations(i), stations(i + 1)))
+        Next
+    End Sub
+
+    ''' <summary>Opens the main window on the test database, its station ports free and no exit prompt.</summary>
+    Public Function OpenMain() As frmMain
+        EnsureSqlServer()
+        Settings.ApplicationGroupFile.PromptOnAppExit = False
+        CabineTRACK_Host_App.App.Configuration.ListenPort = FreePort()
+        Dim main As New frmMain()
+        main.Show()
+        Return main
+    End Function
+
+    Public Function Names(list As ListView) As String()
+        Return list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+    End Function
+
+End Module
+
+''' <summary>
+''' The main window: the station list, its colours, keep on top, the tray, window state, About, Exit.
+''' </summary>
+Public Class MainWindowTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Settings.ApplicationGroupFile.PromptOnAppExit = False
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+        Next
+        ExecuteSql("DELETE FROM Stations")
+        CabineTRACK_Host_App.App.Configuration.StationViewOrder = ""
+    End Sub
+
+    <Fact>
+    Public Sub StationListShowsTheDatabaseStationsInTheSavedOrder()
+        SetStations("Alpha", "10.0.0.1", "Bravo", "10.0.0.2", "Charlie", "10.0.0.3")
+        CabineTRACK_Host_App.App.Configuration.StationViewOrder = "Charlie" & vbLf & "Alpha"
+        Dim main As frmMain = OpenMain()
+        Assert.Equal(Color.Green, main.tsslDatabaseStatus.ForeColor)
+        Assert.True(Pump(Function() main.lsvStations.Items.Count = 3))
+        Assert.Equal({"Charlie", "Alpha", "Bravo"}, Names(main.lsvStations))
+        Assert.Equal("Alpha desc", main.lsvStations.Items(1).SubItems(main.clnLocation.Index).Text)
+    End Sub
+
+    <Fact>
+    Public Sub StationEventsRecolourTheStationsCells()
+        SetStations("Alpha", "10.0.0.1")
+        Dim main As frmMain = OpenMain()
+        Assert.True(Pump(Function() main.lsvStations.Items.Count = 1))
+        Dim row As ListViewItem = main.lsvStations.Items(0)
+        Assert.Equal(Color.LightGray, row.SubItems(main.clnIsRunning.Index).BackColor)
+
+        ' Raised on another thread, as the station manager raises them.
+        Dim info As New StationInfo(New StationConfig("Alpha", "Alpha desc", "10.0.0.1"),
+                                    New StationStatus With {.IsOnLine = True, .IsEnabled = True, .IsRunning = False, .ReaderIsOnLine = True}, Nothing)
+        Dim raised As Task = Task.Run(Sub() SystemManager.GetInstance().mStnMgr_StationConnectionStatusChanged(info))
+        Assert.True(Pump(Function() raised.IsCompleted))
+        Assert.Equal(Color.LightGreen, row.SubItems(main.clnLine.Index).BackColor)
+        Assert.Equal(Color.LightGreen, row.SubItems(main.clnIsEnabled.Index).BackColor)
+        Assert.Equal(Color.Red, row.SubItems(main.clnIsRunning.Index).BackColor)
+
+        info.StnStatus.IsRunning = True
+        info.StnStatus.ReaderIsOnLine = False
+        raised = Task.Run(Sub() SystemManager.GetInstance().mStnMgr_StationStatusChanged(info))
+        Assert.True(Pump(Function() raised.IsCompleted))
+        Assert.Equal("Running", row.SubItems(main.clnIsRunning.Index).Text)
+        Assert.Equal(Color.LightGreen, row.SubItems(main.clnIsRunning.Index).BackColor)
+        Assert.Equal(Color.Red, row.SubItems(main.clnHealth.Index).BackColor)
+
+        info.StnStatus.IsOnLine = False
+        raised = Task.Run(Sub() SystemManager.GetInstance().mStnMgr_StationConnectionStatusChanged(info))
+        Assert.True(Pump(Function() raised.IsCompleted))
+        Assert.Equal(Color.Red, row.SubItems(main.clnLine.Index).BackColor)
+        Assert.Equal(Color.LightGray, row.SubItems(main.clnIsRunning.Index).BackColor)
+    End Sub
+
+    <Fact>
+    Public Sub KeepOnTopCheckBoxKeepsTheWindowOnTop()
+        Dim main As frmMain = OpenMain()
+        main.chkKeepWindowOnTop.Checked = True
+        Assert.True(main.TopMost)
+        main.chkKeepWindowOnTop.Checked = False
+        Assert.False(main.TopMost)
+    End Sub
+
+    <Fact>
+    Public Sub MinimizeToTrayHidesTheWindowAndTheTrayMenuShowsIt()
+        Dim main As frmMain = OpenMain()
+        Dim tray As Object = PrivateField(main, "_sysTrayManager")
+        Dim icon As NotifyIcon = DirectCast(PrivateField(tray, "mSysTray"), NotifyIcon)
+        Dim menu As ContextMenuStrip = DirectCast(PrivateField(tray, "mContextMenu"), ContextMenuStrip)
+        main.chkMinimizeToSysTray.Checked = False
+        Assert.False(icon.Visible)
+
+        main.chkMinimizeToSysTray.Checked = True
+        Assert.True(icon.Visible)
+        main.WindowState = FormWindowState.Minimized
+        Assert.False(main.Visible)
+
+        menu.Items("mnuItemShow").PerformClick()
+        Assert.True(main.Visible)
+        Assert.Equal(FormWindowState.Normal, main.WindowState)
+        menu.Items(1).PerformClick()
+        Assert.False(main.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub WindowStateIsSavedOnExitAndRestoredOnTheNextStart()
+        Dim main As frmMain = OpenMain()
+        main.Bounds = New Rectangle(30, 40, 640, 320)
+        main.chkKeepWindowOnTop.Checked = True
+        main.chkMinimizeToSysTray.Checked = True
+        main.Close()
+
+        ' The next start reads AppConfig.xml afresh.
+        CabineTRACK_Host_App.App.Configuration = New AppConfig()
+        CabineTRACK_Host_App.App.Configuration.Initialize()
+        main = OpenMain()
+        Assert.Equal(New Rectangle(30, 40, 640, 320), main.Bounds)
+        Assert.True(main.chkKeepWindowOnTop.Checked AndAlso main.TopMost)
+        Assert.True(main.chkMinimizeToSysTray.Checked)
+        main.chkMinimizeToSysTray.Checked = False
+    End Sub
+
+    <Fact>
+    Public Sub HelpAboutShowsTheProductAndCloses()
+        Dim main As frmMain = OpenMain()
+        Dim shown As String = Nothing
+        OnNextWindow(Sub(f)
+                         shown = DirectCast(f, frmAbout).lblProduct.Text
+                         DirectCast(f, frmAbout).btnOK.PerformClick()
+                     End Sub)
+        main.mnuHelpAbout.PerformClick()
+        Assert.StartsWith("CabineTRACK Host App" & vbNewLine & "Version 1.0.0", shown)
+        Assert.Empty(Application.OpenForms.OfType(Of frmAbout)())
+    End Sub
+
+    <Fact>
+    Public Sub FileExitAsksThenStopsTheManagersAndTheirThreads()
+        SetStations("Alpha", "10.0.0.1")
+        Dim main As frmMain = OpenMain()
+        Assert.True(Pump(Function() main.lsvStations.Items.Count = 1))
+        Dim port As Integer = CabineTRACK_Host_App.App.Configuration.ListenPort
+        Settings.ApplicationGroupFile.PromptOnAppExit = True
+
+        OnNextWindow(Sub(box) box.DialogResult = DialogResult.No)
+        main.mnuFileExit.PerformClick()
+        Assert.False(main.IsDisposed)
+
+        OnNextWindow(Sub(box) box.DialogResult = DialogResult.Yes)
+        main.mnuFileExit.PerformClick()
+        Assert.True(main.IsDisposed)
+        Assert.True(SystemManager.GetInstance().JoinThread(3000))
+        Assert.True(StationManager.GetInstance().JoinThread(3000))
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Any, port + 1)
+        listener.Start()
+        listener.Stop()
+    End Sub
+
+End Class
