@@ -15,6 +15,8 @@ Public Class ConfigTests
         File.WriteAllText(configFile, "<AppConfig><ListenPort>not xml")
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App.exe") & """") With {.UseShellExecute = False}
         info.EnvironmentVariables("HOME") = home
+        ' The program is single-instance: a second one hands over to the first through a pipe in TMPDIR.
+        info.EnvironmentVariables("TMPDIR") = home
         Using program As Process = Process.Start(info)
             Try
                 Assert.True(WaitFor(Function() File.Exists(configFile) AndAlso File.ReadAllText(configFile).Contains("</AppConfig>"), 30000))

@@ -131,24 +131,30 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub MinimizeToTrayHidesTheWindowAndTheTrayMenuShowsIt()
+    Public Sub MinimizeToTrayShowsTheTrayIconWhoseMenuHidesShowsAndExits()
         Dim main As frmMain = OpenMain()
         Dim tray As Object = PrivateField(main, "_sysTrayManager")
         Dim icon As NotifyIcon = DirectCast(PrivateField(tray, "mSysTray"), NotifyIcon)
         Dim menu As ContextMenuStrip = DirectCast(PrivateField(tray, "mContextMenu"), ContextMenuStrip)
         main.chkMinimizeToSysTray.Checked = False
         Assert.False(icon.Visible)
-
         main.chkMinimizeToSysTray.Checked = True
         Assert.True(icon.Visible)
-        main.WindowState = FormWindowState.Minimized
-        Assert.False(main.Visible)
 
-        menu.Items("mnuItemShow").PerformClick()
-        Assert.True(main.Visible)
-        Assert.Equal(FormWindowState.Normal, main.WindowState)
+        ' Minimising needs a window manager, which Xvfb lacks; the menu's Hide takes the same path.
         menu.Items(1).PerformClick()
         Assert.False(main.Visible)
+        menu.Items("mnuItemShow").PerformClick()
+        Assert.True(main.Visible)
+
+        ' Turning the setting off brings a hidden window back.
+        menu.Items(1).PerformClick()
+        main.chkMinimizeToSysTray.Checked = False
+        Assert.True(main.Visible)
+        Assert.False(icon.Visible)
+
+        menu.Items(3).PerformClick()
+        Assert.True(main.IsDisposed)
     End Sub
 
     <Fact>

@@ -51,7 +51,7 @@ Partial Public Class frmMain
             Dim messageText As String = "Screw you." & vbNewLine & vbNewLine & "Now I work both yes and no! All votes!"
 
             ' Whatever they answer, set the flag to indicate whether we will allow them to close the app.
-            shouldExit = ((MessageBox.Show(captionText, messageText,
+            shouldExit = ((MessageBox.Show(messageText, captionText,
                                            Settings.ApplicationGroupFile.PromptDefaultBtn,
                                            Settings.ApplicationGroupFile.PromptIconType) = DialogResult.Yes) = False)
         End If
@@ -71,8 +71,10 @@ Partial Public Class frmMain
 
         'unload all devices when the form is closing
         SaveWindowState()
-        Me.Dispose()
+        ' The managers are stopped before the form is disposed: disposing ends the message loop,
+        ' and ShutdownApp still pumps the messages their last events send to this form.
         ShutdownApp()
+        Me.Dispose()
 
     End Sub
 
