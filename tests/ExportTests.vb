@@ -51,7 +51,7 @@ Public Class ExportTests
         SendTags({Tag})
         Assert.True(WaitFor(Function() QueryColumn("SELECT TagId FROM TagHistory WHERE TagId = '" & Tag & "'").Count = 1))
         Dim LogFolder As String = Path.Combine(ConnectionStrings.GetLocalDataPath(), "DbLogs")
-        Assert.True(WaitFor(Function() Directory.GetFiles(LogFolder, "DBException-*").Any(Function(f) File.ReadAllText(f).Contains(Tag))))
+        Assert.True(WaitFor(Function() Directory.Exists(LogFolder) AndAlso Directory.GetFiles(LogFolder, "DBException-*").Any(Function(f) File.ReadAllText(f).Contains(Tag))))
     End Sub
 
     <Fact>

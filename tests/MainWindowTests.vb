@@ -57,6 +57,15 @@ Friend Module FormDriver
         Return main
     End Function
 
+    ''' <summary>Closes the windows a test left open and waits for the managers' threads to end.</summary>
+    Public Sub CloseAll()
+        Settings.ApplicationGroupFile.PromptOnAppExit = False
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+        Next
+        Assert.True(Pump(Function() SystemManager.GetInstance().JoinThread(0) AndAlso StationManager.GetInstance().JoinThread(0)))
+    End Sub
+
     Public Function Names(list As ListView) As String()
         Return list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
     End Function
@@ -70,10 +79,7 @@ Public Class MainWindowTests
     Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Settings.ApplicationGroupFile.PromptOnAppExit = False
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
+        CloseAll()
         ExecuteSql("DELETE FROM Stations")
         CabineTRACK_Host_App.App.Configuration.StationViewOrder = ""
     End Sub
@@ -203,8 +209,7 @@ Public Class MainWindowTests
         OnNextWindow(Sub(box) box.DialogResult = DialogResult.Yes)
         main.mnuFileExit.PerformClick()
         Assert.True(main.IsDisposed)
-        Assert.True(SystemManager.GetInstance().JoinThread(3000))
-        Assert.True(StationManager.GetInstance().JoinThread(3000))
+        Assert.True(Pump(Function() SystemManager.GetInstance().JoinThread(0) AndAlso StationManager.GetInstance().JoinThread(0)))
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Any, port + 1)
         listener.Start()
         listener.Stop()

@@ -9,12 +9,11 @@ Public Class OptionsTests
 
     Private ReadOnly _goodConnStr As String = EnsureSqlServer()
     Private ReadOnly _dataSource As String = CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource
-    Private ReadOnly _closedPortConnStr As String = String.Format("Data Source=127.0.0.1,{0};Initial Catalog=CabineTRACK;User ID=sa;Password=x;Connect Timeout=3", FreePort())
+    Private ReadOnly _downDb As New SwitchedDatabase()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Close()
-        Next
+        _downDb.Dispose()
+        CloseAll()
         EnsureSqlServer()
         CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource = _dataSource
         ExecuteSql("DELETE FROM Stations")
@@ -29,13 +28,14 @@ Public Class OptionsTests
     <Fact>
     Public Sub OptionsReconnectsTheMainWindowWithTheTestedConnection()
         SetStations("Alpha", "10.0.0.1")
-        CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource = "127.0.0.1," & FreePort()
+        CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource = _downDb.DataSource
         Dim main As frmMain = OpenMain()
         Assert.Equal(Color.Red, main.tsslDatabaseStatus.BackColor)
 
         Dim box As String = Nothing
         OnNextWindow(Sub(f)
                          Dim dlg As frmOptions = DirectCast(f, frmOptions)
+                         dlg.tvwOptions.SelectedNode = dlg.tvwOptions.Nodes("tvnDatabase")
                          dlg.txtCabineTRACKDbConnStr.Text = _goodConnStr
                          OnNextWindow(Sub(b)
                                           box = b.Text
@@ -46,9 +46,39 @@ Public Class OptionsTests
                      End Sub)
         main.mnuToolsOptions.PerformClick()
         Assert.Equal("Test Connection", box)
-        Assert.Equal(_dataSource, CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource)
+        Dim saved As New AppConfig()
+        saved.Initialize()
+        Assert.Equal(_dataSource, saved.SQLCabineTRACKDataSource)
         Assert.Equal(Color.Green, main.tsslDatabaseStatus.ForeColor)
         Assert.True(Pump(Function() main.lsvStations.Items.Count = 1))
+    End Sub
+
+    <Fact>
+    Public Sub StationsAddedOnceTheDatabaseIsBackShowAfterOptionsOk()
+        SetStations()
+        CabineTRACK_Host_App.App.Configuration.SQLCabineTRACKDataSource = _downDb.DataSource
+        Dim main As frmMain = OpenMain()
+        Assert.Equal(Color.Red, main.tsslDatabaseStatus.BackColor)
+
+        _downDb.IsUp = True
+        ' Skips the wait the connection pool keeps after a failed open (5 s and more).
+        SqlClient.SqlConnection.ClearAllPools()
+        OnNextWindow(Sub(f)
+                         Dim dlg As frmEditStations = DirectCast(f, frmEditStations)
+                         OnNextWindow(Sub(e)
+                                          Dim edit As frmEditStation = DirectCast(e, frmEditStation)
+                                          edit.txtName.Text = "Charlie"
+                                          edit.txtIPAddress.Text = "10.0.0.3"
+                                          edit.btnOK.PerformClick()
+                                      End Sub)
+                         dlg.btnNew.PerformClick()
+                         dlg.btnClose.PerformClick()
+                     End Sub)
+        main.mnuToolsEditStations.PerformClick()
+        OnNextWindow(Sub(f) DirectCast(f, frmOptions).btnOK.PerformClick())
+        main.mnuToolsOptions.PerformClick()
+        Assert.Equal(Color.Green, main.tsslDatabaseStatus.ForeColor)
+        Assert.True(Pump(Function() Names(main.lsvStations).Contains("Charlie")))
     End Sub
 
     <Fact>
@@ -71,6 +101,7 @@ Public Class OptionsTests
         dlg.txtSubject.Text = "New subject"
         dlg.btnOK.PerformClick()
         Assert.True(dlg.IsDisposed)
+        My.Settings.Reload()
         Assert.True(My.Settings.Email_Enabled)
         Assert.Equal("127.0.0.1", My.Settings.Email_SMTPServerName)
         Assert.Equal("host@example.com", My.Settings.Email_FromAddress)
@@ -87,7 +118,8 @@ Public Class OptionsTests
                                                                              boxes.Add(b.Text)
                                                                              b.DialogResult = result
                                                                          End Sub)
-        dlg.txtCabineTRACKDbConnStr.Text = _closedPortConnStr
+        dlg.tvwOptions.SelectedNode = dlg.tvwOptions.Nodes("tvnDatabase")
+        dlg.txtCabineTRACKDbConnStr.Text = _goodConnStr.Replace(_dataSource, _downDb.DataSource)
         answer(DialogResult.OK)
         dlg.btnTestCabineTRACKDbConnStr.PerformClick()
         answer(DialogResult.No)
@@ -120,6 +152,7 @@ Public Class OptionsTests
         Dim mailLog As String = EnsureSmtpServer()
         Dim subject As String = "Options test " & Guid.NewGuid().ToString("N")
         Dim dlg As frmOptions = OpenOptions()
+        dlg.tvwOptions.SelectedNode = dlg.tvwOptions.Nodes("tvnEmailNotification")
         dlg.chkEnableEmailNotifications.Checked = True
         dlg.txtSMTPServerName.Text = "127.0.0.1"
         dlg.txtFromAddress.Text = "host@example.com"
@@ -138,4 +171,42 @@ Public Class OptionsTests
         Assert.Contains("To: ops@example.com", mail())
     End Sub
 
+End Class
+
+''' <summary>
+''' The database at an address of its own, down or up: while down it drops each connection at once
+''' (on a closed port Mono's SqlClient retries for the whole connect timeout), while up it passes
+''' each connection through to the SQL stand-in.
+''' </summary>
+Friend Class SwitchedDatabase
+    Implements IDisposable
+
+    Private ReadOnly _listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+    Public IsUp As Boolean
+    Public ReadOnly DataSource As String
+
+    Public Sub New()
+        Dim sqlPort As Integer = CInt(New SqlClient.SqlConnectionStringBuilder(EnsureSqlServer()).DataSource.Split(","c)(1))
+        _listener.Start()
+        DataSource = "127.0.0.1," & CType(_listener.LocalEndpoint, Net.IPEndPoint).Port
+        Threading.ThreadPool.QueueUserWorkItem(Sub()
+                                                   Try
+                                                       While True
+                                                           Dim client As Net.Sockets.TcpClient = _listener.AcceptTcpClient()
+                                                           If Not IsUp Then
+                                                               client.Close()
+                                                               Continue While
+                                                           End If
+                                                           Dim server As New Net.Sockets.TcpClient("127.0.0.1", sqlPort)
+                                                           client.GetStream().CopyToAsync(server.GetStream()).ContinueWith(Sub(t) server.Close())
+                                                           server.GetStream().CopyToAsync(client.GetStream()).ContinueWith(Sub(t) client.Close())
+                                                       End While
+                                                   Catch ex As Exception
+                                                   End Try
+                                               End Sub)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _listener.Stop()
+    End Sub
 End Class

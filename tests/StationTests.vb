@@ -1,7 +1,6 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
-Imports App.Singletons
 Imports CabineTRACK_Host_App
 Imports RenleTro.NAAP
 Imports RenleTro.NAAP.CabineTRACK
@@ -109,12 +108,11 @@ Public Class TestStationManager
     End Property
 
     Public Shared Function Create(ParamArray Stations()() As String) As TestStationManager
-        EnsureSqlServer()
         ExecuteSql("DELETE FROM Stations WHERE Location LIKE '127.0.8.%'")
         For Each Stn As String() In Stations
             ExecuteSql(String.Format("INSERT INTO Stations (Name, Description, Location, StationAlias) VALUES ('{0}', '{1}', '{2}', '{3}')", Stn))
         Next
-        DBManager.GetInstance().OpenDatabase(ConnectionStrings.GetDefaultConnectionString(), 30)
+        DBManager.GetInstance().OpenDatabase(EnsureSqlServer(), 30)
         Dim Mgr As New TestStationManager()
         CabineTRACK_Host_App.App.Configuration.ListenPort = Mgr.NaapPort
         Mgr.Startup()

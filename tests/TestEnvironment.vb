@@ -107,7 +107,12 @@ Public Module TestEnvironment
         Dim info As New ProcessStartInfo(fileName, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Dim p As Process = Process.Start(info)
         Started.Add(p)
-        If Started.Count = 1 Then AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Started.ForEach(Sub(x) If Not x.HasExited Then x.Kill())
+        If Started.Count = 1 Then
+            ' xunit runs the tests in an AppDomain of their own, which unloads before the process exits.
+            Dim stopAll As EventHandler = Sub() Started.ForEach(Sub(x) If Not x.HasExited Then x.Kill())
+            AddHandler AppDomain.CurrentDomain.ProcessExit, stopAll
+            AddHandler AppDomain.CurrentDomain.DomainUnload, stopAll
+        End If
         If outputFile IsNot Nothing Then
             Dim copy As Action(Of StreamReader) = Sub(r) ThreadPool.QueueUserWorkItem(Sub()
                                                                                            Dim line As String = r.ReadLine()

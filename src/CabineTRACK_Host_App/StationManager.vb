@@ -261,6 +261,7 @@ Public Class StationManager
         End If
       Else
         ' Close this connection.
+        Logger.LogEvent(LogLevel.Warning, "Connection from an unknown station closed.", IPAdrs)
         StnComm.Shutdown()
       End If
     Catch ex As Exception

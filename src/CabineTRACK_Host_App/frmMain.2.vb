@@ -146,9 +146,10 @@ Partial Public Class frmMain
                 LoadStationsFromConfig()
             End If
             ' The station manager reloads its list only when a station was added, edited or
-            ' deleted, and its events then update this list.
+            ' deleted, and its events then update this list. None runs after a start without the
+            ' database.
             If newFrm.StnConfigChanged Then
-                _systemManager.UpdateStationList()
+                _systemManager?.UpdateStationList()
             End If
         End Using
     End Sub
@@ -156,9 +157,9 @@ Partial Public Class frmMain
     Private Sub Options_Click(sender As Object, e As EventArgs)
         Using newFrm As frmOptions = New frmOptions()
             Dim result = newFrm.ShowDialog()
-            ' A failed connection is tried again once the options dialog closes. Nothing is done
-            ' while the connection is up.
-            If Not _dbManager.IsConnected Then InitializeApplication()
+            ' A failed start is tried again once the options dialog closes: while the connection is
+            ' down, or when it came back (e.g. through Edit Stations) after a start without it.
+            If Not _dbManager.IsConnected OrElse _systemManager Is Nothing Then InitializeApplication()
         End Using
     End Sub
 
