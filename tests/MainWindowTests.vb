@@ -64,6 +64,13 @@ Friend Module FormDriver
             f.Close()
         Next
         Assert.True(Pump(Function() SystemManager.GetInstance().JoinThread(0) AndAlso StationManager.GetInstance().JoinThread(0)))
+        ' Each start of the singletons adds its handlers again (see SystemManager.InitManager); the
+        ' next test's start begins without those of the last.
+        For Each mgr As Object In {SystemManager.GetInstance(), StationManager.GetInstance()}
+            For Each handlers As FieldInfo In mgr.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(f) GetType([Delegate]).IsAssignableFrom(f.FieldType))
+                handlers.SetValue(mgr, Nothing)
+            Next
+        Next
     End Sub
 
     Public Function Names(list As ListView) As String()
