@@ -179,35 +179,5 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property DATA_SNAPSHOT_THREAD_NAME() As String
-            Get
-                Return ResourceManager.GetString("DATA_SNAPSHOT_THREAD_NAME")
-            End Get
-        End Property
-
-        Friend ReadOnly Property GENERIC_THREAD_EXCEPTION() As String
-            Get
-                Return ResourceManager.GetString("GENERIC_THREAD_EXCEPTION")
-            End Get
-        End Property
-
-        Friend ReadOnly Property FAILED_TO_CONNECT_TO_SQL_DB() As String
-            Get
-                Return ResourceManager.GetString("FAILED_TO_CONNECT_TO_SQL_DB")
-            End Get
-        End Property
-
-        Friend ReadOnly Property FAILED_TO_COPY_TABLE() As String
-            Get
-                Return ResourceManager.GetString("FAILED_TO_COPY_TABLE")
-            End Get
-        End Property
-
-        Friend ReadOnly Property FAILED_TO_CREATE_DATABASE_SNAPSHOT() As String
-            Get
-                Return ResourceManager.GetString("FAILED_TO_CREATE_DATABASE_SNAPSHOT")
-            End Get
-        End Property
-
     End Module
 End Namespace
