@@ -253,12 +253,6 @@ Public Class DBManager
     Private Sub LogError(ByVal Command As String)
         LogError("InsertStation", Command)
     End Sub
-    Private Sub logTagObservation(TagObs As TagObservation)
-        LogError("TagObservations", TagObs.ToString())
-    End Sub
-    Private Sub logSqlCommand(line As String)
-        LogError("SqlCommands", line)
-    End Sub
     Private Sub LogError(ByVal LogName As String, ByVal Text As String)
         Try
 

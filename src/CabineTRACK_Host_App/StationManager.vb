@@ -887,51 +887,6 @@ Public Class StationManager
     End If
   End Sub
 
-  Private Function GetReadLocation(ByVal TagObs As TagObservation) As String
-    ' The text is appended before Substring so a short station name does not make Substring
-    ' throw.
-    Dim StnName As String = (TagObs.StationName & StringTable.ReadString(18420)).Substring(EmbeddedBytes.ReadInt(6092), EmbeddedBytes.ReadInt(6096))
-    ' Mod keeps the reader id and antenna within a fixed range before they are appended to the
-    ' location text.
-    Dim ReaderStr As String = (TagObs.ReaderId Mod EmbeddedBytes.ReadInt(6100)).ToString
-
-    Return StnName & ReaderStr & (TagObs.Antenna Mod EmbeddedBytes.ReadInt(6104)).ToString
-  End Function
-
-  ''' <summary>
-  ''' Reconnects only when more seconds than the stored threshold have passed since LastAttempt.
-  ''' LastAttempt starts at DateTime.MinValue, so the first check always tries. The lost, restored
-  ''' and failed messages are only written when the connection was previously up.
-  ''' </summary>
-  Private Function CheckDBConnection(ByVal DBDescription As String, ByVal DBConn As SqlConnectionManager, ByVal ConnStr As String, ByRef WasConnected As Boolean, ByRef LastAttempt As DateTime) As Boolean
-    If Not DBConn.IsConnected Then
-      If WasConnected Then
-        Log.Write(CType(EmbeddedBytes.ReadInt(6108), LogLevel), StringTable.ReadString(18437), DBDescription)
-      End If
-
-      Dim TimeSinceLastAttempt As TimeSpan = DateTime.Now.Subtract(LastAttempt)
-
-      If TimeSinceLastAttempt.TotalSeconds > EmbeddedBytes.ReadDouble(6120) Then
-        DBConn.Connect(ConnStr, EmbeddedBytes.ReadInt(6128))
-
-        Dim Connected As Boolean = DBConn.IsConnected
-
-        If WasConnected Then
-          If Connected Then
-            Log.Write(CType(EmbeddedBytes.ReadInt(6132), LogLevel), StringTable.ReadString(18546), DBDescription)
-          Else
-            Log.Write(CType(EmbeddedBytes.ReadInt(6144), LogLevel), StringTable.ReadString(18631), DBDescription)
-          End If
-        End If
-
-        WasConnected = Connected
-        LastAttempt = DateTime.Now
-      End If
-    Else
-      WasConnected = EmbeddedBytes.ReadInt(6156) <> 0
-    End If
-  End Function
-
   Protected Sub SendStatusChangedEmail(ByVal StnStatusEvent As StationStatusEvent)
     ' Nothing is built when notification is disabled. The send result is not acted on.
     If EmailSender.IsEnabled Then

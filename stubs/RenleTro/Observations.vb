@@ -74,7 +74,7 @@ Namespace RenleTro.CabineTRACK.AWC
             End Set
         End Property
 
-        ''' <summary>The decoded tag (an AWC96, a CALVENEX96 or a plain EPC96), or Nothing when TagID is not a 96-bit EPC.</summary>
+        ''' <summary>The decoded tag (an AWC96 or a plain EPC96), or Nothing when TagID is not a 96-bit EPC.</summary>
         Public ReadOnly Property Tag As EPC96
             Get
                 Return mTag

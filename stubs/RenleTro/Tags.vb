@@ -8,14 +8,11 @@
 ' Bits are counted from 0 = the most significant bit of the first EPC digit. The first 8 bits (the
 ' header) say how the rest is laid out:
 '
-'   Header 35 (hex): AWC96                      Header CA (hex): CALVENEX96
-'     bits  8-35  ManagerNumber (also RawCID)     bits  8-19  MfgCode
-'     bits 36-59  ObjectClass (the item):         bits 20-27  PlantCode
-'                 ItemID is its decimal text,     bits 28-35  StationId
-'                 or "NRI" when it is 0           bits 36-51  ShiftDate, days after 2000-01-01
-'       36-43 Species   44-47 Grade               bits 52-55  Shift
-'       48-53 Length    54-59 Width               bits 56-75  ItemNumber: decimal text, "NRI" when 0
-'     bits 60-95  SerialNumber, made of:          bits 76-95  SerialNumber
+'   Header 35 (hex): AWC96
+'     bits  8-35  ManagerNumber (also RawCID)
+'     bits 36-59  ObjectClass (the item): ItemID is its decimal text, or "NRI" when it is 0
+'       36-43 Species   44-47 Grade   48-53 Length   54-59 Width
+'     bits 60-95  SerialNumber, made of:
 '       60-75 ProductionDate, days after 2000-01-01 (Encoded_Timestamp is the same date)
 '       76-79 Flags (bit 79, the lowest, is ToxicWasteCCA)
 '       80-86 HeartwoodPercentage
@@ -24,7 +21,6 @@
 ' Any other header gives a plain EPC96 (header, PC, CRC and EPC only).
 Imports System.Globalization
 Imports RenleTro.CabineTRACK.AWC
-Imports RenleTro.CabineTRACK.CALVENEX
 
 Namespace RenleTro.RFID.EPCglobal
 
@@ -58,7 +54,6 @@ Namespace RenleTro.RFID.EPCglobal
             End If
             Select Case Epc(0)
                 Case AWC96.HeaderValue : Return New AWC96(Epc, PC, CRC)
-                Case CALVENEX96.HeaderValue : Return New CALVENEX96(Epc, PC, CRC)
                 Case Else : Return New EPC96(Epc, PC, CRC)
             End Select
         End Function
@@ -231,50 +226,8 @@ Namespace RenleTro.CabineTRACK.AWC
 End Namespace
 
 Namespace RenleTro.CabineTRACK.CALVENEX
-
-    Public Class CALVENEX96
-        Inherits RFID.EPCglobal.EPC96
-
-        Friend Const HeaderValue As Byte = &HCA
-
-        Friend Sub New(EpcBytes() As Byte, PC As Integer, CRC As Integer)
-            MyBase.New(EpcBytes, PC, CRC)
-        End Sub
-
-        Friend Function Field(Offset As Integer, Width As Integer) As Long
-            Return Bits(Offset, Width)
-        End Function
-
-        Friend Shared Function DateField(Days As Long) As Date
-            Return DaysAfter2000(Days)
-        End Function
-    End Class
-
-    ''' <summary>The fields of a CALVENEX96 tag, as CALVENEX.GetXxx(tag).</summary>
-    <HideModuleName>
-    Public Module CALVENEXFields
-        Public Function GetMfgCode(Tag As CALVENEX96) As Short
-            Return CShort(Tag.Field(8, 12))
-        End Function
-        Public Function GetPlantCode(Tag As CALVENEX96) As Short
-            Return CShort(Tag.Field(20, 8))
-        End Function
-        Public Function GetStationId(Tag As CALVENEX96) As Short
-            Return CShort(Tag.Field(28, 8))
-        End Function
-        Public Function GetShiftDate(Tag As CALVENEX96) As Date
-            Return CALVENEX96.DateField(Tag.Field(36, 16))
-        End Function
-        Public Function GetShift(Tag As CALVENEX96) As Short
-            Return CShort(Tag.Field(52, 4))
-        End Function
-        Public Function GetItemNumber(Tag As CALVENEX96) As String
-            Dim Item As Long = Tag.Field(56, 20)
-            Return If(Item = 0, "NRI", Item.ToString(CultureInfo.InvariantCulture))
-        End Function
-        Public Function GetSerialNumber(Tag As CALVENEX96) As Integer
-            Return CInt(Tag.Field(76, 20))
-        End Function
+    ' Imported by the program; none of its members are called, so it only needs to exist.
+    Friend Module CALVENEXNamespace
     End Module
 End Namespace
 
