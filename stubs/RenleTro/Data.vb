@@ -69,13 +69,6 @@ Namespace RenleTro.Data
             End Get
         End Property
 
-        ''' <summary>Same as IsConnected: statements can be run.</summary>
-        Public ReadOnly Property IsOK As Boolean
-            Get
-                Return IsConnected
-            End Get
-        End Property
-
         ''' <summary>
         ''' True while the connection is open; when it is not, this tries to open it now and reports
         ''' whether that worked (False also when there is no connection string).
@@ -139,13 +132,6 @@ Namespace RenleTro.Data
         Public Function OpenDatabase(ConnectionString As String, Timeout As Integer) As Boolean
             Return Connect(ConnectionString, Timeout)
         End Function
-
-        ''' <summary>True once the connection is open.</summary>
-        Public ReadOnly Property Initialized As Boolean
-            Get
-                Return IsConnected
-            End Get
-        End Property
 
         Public Shared Function ExecReader(Manager As SqlConnectionManager, Sql As String) As SqlDataReader
             Return DirectCast(Manager.RunReader(Sql), SqlDataReader)
@@ -277,29 +263,10 @@ Namespace RenleTro.Data
             Return Convert.ToString(Value, CultureInfo.InvariantCulture)
         End Function
 
-        ''' <summary>A value as SQL: numbers and booleans bare, text and dates quoted.</summary>
-        Public Function EscStr(Value As Object) As String
-            If IsNull(Value) Then Return "NULL"
-            If TypeOf Value Is String OrElse TypeOf Value Is Char OrElse TypeOf Value Is Date Then Return Quote(Plain(Value))
-            Return Plain(Value)
-        End Function
-
         ''' <summary>A value as quoted SQL text.</summary>
         Public Function Sq(Value As Object) As String
             If IsNull(Value) Then Return "NULL"
             Return Quote(Plain(Value))
-        End Function
-
-        ''' <summary>Quoted text; NULL for Nothing, and for "" when NullIfEmpty.</summary>
-        Public Function NSq(Value As String, NullIfEmpty As Boolean) As String
-            If Value Is Nothing OrElse (NullIfEmpty AndAlso Value.Length = 0) Then Return "NULL"
-            Return Quote(Value)
-        End Function
-
-        ''' <summary>A quoted timestamp, or only its date when DateOnly.</summary>
-        Public Function ETSq(Value As Date, DateOnly As Boolean) As String
-            If IsNull(Value) Then Return "NULL"
-            Return Quote(Value.ToString(If(DateOnly, "yyyy-MM-dd", DateFormat), CultureInfo.InvariantCulture))
         End Function
 
         ''' <summary>
@@ -334,11 +301,5 @@ Namespace RenleTro.Data
             Return DbDate(Value, DateFormat, Quoted)
         End Function
 
-        ''' <summary>A column value as text: DefaultValue for NULL, trimmed when asked.</summary>
-        Public Function NullStr(Value As Object, DefaultValue As String, Trimmed As Boolean) As String
-            If Value Is Nothing OrElse TypeOf Value Is DBNull Then Return DefaultValue
-            Dim Text As String = Convert.ToString(Value, CultureInfo.InvariantCulture)
-            Return If(Trimmed, Text.Trim(), Text)
-        End Function
     End Module
 End Namespace

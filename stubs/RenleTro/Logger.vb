@@ -85,10 +85,6 @@ Namespace RenleTro.Logger
             Submit(Level, Fmt, Params)
         End Sub
 
-        Public Shared Sub WriteEvent(Level As LogLevel, Fmt As String, ParamArray Params() As Object)
-            Submit(Level, Fmt, Params)
-        End Sub
-
         Public Shared Function LogMessage(Level As LogLevel, Fmt As String, ParamArray Params() As Object) As Boolean
             Return Submit(Level, Fmt, Params)
         End Function

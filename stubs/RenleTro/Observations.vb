@@ -15,10 +15,9 @@
 '     <ObsType>Good</ObsType>                            an ObservationType name or number
 '     <RunNumber>R1001</RunNumber>  <Warehouse>01</Warehouse>
 '     <RsnCode>A</RsnCode>                               one character
-'     <RecordType>R</RecordType>  <GroupId/>  <Location/>  <LocationCode/>  <DefectCode/>
+'     <Location/>  <LocationCode/>  <DefectCode/>
 '     <UserId/>  <Comment/>
 '     <ProviderBasedScrap>false</ProviderBasedScrap>    true/false or 1/0, False when missing
-'     <IsFrontface>false</IsFrontface>                   true/false or 1/0, False when missing
 '   </NewTagData>
 '
 ' Text fields that are missing stay Nothing.
@@ -53,15 +52,12 @@ Namespace RenleTro.CabineTRACK.AWC
         Public Property RunNumber As String
         Public Property Warehouse As String
         Public Property RsnCode As Char
-        Public Property RecordType As String
-        Public Property GroupId As String
         Public Property Location As String
         Public Property LocationCode As String
         Public Property DefectCode As String
         Public Property UserId As String
         Public Property ProviderBasedScrap As Boolean
         Public Property Comment As String
-        Public Property IsFrontface As Boolean
 
         ''' <summary>The tag as read (hex); setting it decodes Tag.</summary>
         Public Property TagID As String
@@ -76,18 +72,6 @@ Namespace RenleTro.CabineTRACK.AWC
 
         ''' <summary>The decoded tag (an AWC96 or a plain EPC96), or Nothing when TagID is not a 96-bit EPC.</summary>
         Public ReadOnly Property Tag As EPC96
-            Get
-                Return mTag
-            End Get
-        End Property
-
-        Public ReadOnly Property TagData As EPC96
-            Get
-                Return mTag
-            End Get
-        End Property
-
-        Public ReadOnly Property DecodedTag As EPC96
             Get
                 Return mTag
             End Get
@@ -160,15 +144,12 @@ Namespace RenleTro.CabineTRACK.Lordezo
                 Obs.Warehouse = Text("Warehouse")
                 Dim Rsn As String = Text("RsnCode")
                 If Not String.IsNullOrEmpty(Rsn) Then Obs.RsnCode = Rsn(0)
-                Obs.RecordType = Text("RecordType")
-                Obs.GroupId = Text("GroupId")
                 Obs.Location = Text("Location")
                 Obs.LocationCode = Text("LocationCode")
                 Obs.DefectCode = Text("DefectCode")
                 Obs.UserId = Text("UserId")
                 Obs.Comment = Text("Comment")
                 Obs.ProviderBasedScrap = Flag("ProviderBasedScrap")
-                Obs.IsFrontface = Flag("IsFrontface")
                 Return Obs
             End Function
         End Class

@@ -9,14 +9,10 @@
 ' header) say how the rest is laid out:
 '
 '   Header 35 (hex): AWC96
-'     bits  8-35  ManagerNumber (also RawCID)
+'     bits  8-35  ManagerNumber
 '     bits 36-59  ObjectClass (the item): ItemID is its decimal text, or "NRI" when it is 0
-'       36-43 Species   44-47 Grade   48-53 Length   54-59 Width
-'     bits 60-95  SerialNumber, made of:
-'       60-75 ProductionDate, days after 2000-01-01 (Encoded_Timestamp is the same date)
-'       76-79 Flags (bit 79, the lowest, is ToxicWasteCCA)
-'       80-86 HeartwoodPercentage
-'       87-90 RawZone   91-94 Data_4   95 EPCPadding
+'     bits 60-95  SerialNumber; bits 60-75 are also Encoded_Timestamp, days after 2000-01-01
+'     bits 91-94  Data_4   bit 95 EPCPadding
 '     Checksum is the exclusive-or of the 12 EPC bytes.
 ' Any other header gives a plain EPC96 (header, PC, CRC and EPC only).
 Imports System.Globalization
@@ -115,19 +111,9 @@ Namespace RenleTro.CabineTRACK.AWC
             MyBase.New(EpcBytes, PC, CRC)
         End Sub
 
-        Public ReadOnly Property RawPC As Integer
-            Get
-                Return PC
-            End Get
-        End Property
         Public ReadOnly Property ManagerNumber As Integer
             Get
                 Return CInt(Bits(8, 28))
-            End Get
-        End Property
-        Public ReadOnly Property RawCID As Integer
-            Get
-                Return ManagerNumber
             End Get
         End Property
         Public ReadOnly Property ObjectClass As Integer
@@ -140,59 +126,14 @@ Namespace RenleTro.CabineTRACK.AWC
                 Return If(ObjectClass = 0, "NRI", ObjectClass.ToString(CultureInfo.InvariantCulture))
             End Get
         End Property
-        Public ReadOnly Property Species As Integer
-            Get
-                Return CInt(Bits(36, 8))
-            End Get
-        End Property
-        Public ReadOnly Property Grade As Integer
-            Get
-                Return CInt(Bits(44, 4))
-            End Get
-        End Property
-        Public ReadOnly Property Length As Integer
-            Get
-                Return CInt(Bits(48, 6))
-            End Get
-        End Property
-        Public ReadOnly Property Width As Integer
-            Get
-                Return CInt(Bits(54, 6))
-            End Get
-        End Property
         Public ReadOnly Property SerialNumber As Long
             Get
                 Return Bits(60, 36)
             End Get
         End Property
-        Public ReadOnly Property ProductionDate As Date
-            Get
-                Return DaysAfter2000(Bits(60, 16))
-            End Get
-        End Property
         Public ReadOnly Property Encoded_Timestamp As Date
             Get
-                Return ProductionDate
-            End Get
-        End Property
-        Public ReadOnly Property Flags As Integer
-            Get
-                Return CInt(Bits(76, 4))
-            End Get
-        End Property
-        Public ReadOnly Property ToxicWasteCCA As Boolean
-            Get
-                Return (Flags And 1) <> 0
-            End Get
-        End Property
-        Public ReadOnly Property HeartwoodPercentage As Integer
-            Get
-                Return CInt(Bits(80, 7))
-            End Get
-        End Property
-        Public ReadOnly Property RawZone As Integer
-            Get
-                Return CInt(Bits(87, 4))
+                Return DaysAfter2000(Bits(60, 16))
             End Get
         End Property
         Public ReadOnly Property Data_4 As Integer
