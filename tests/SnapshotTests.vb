@@ -21,7 +21,7 @@ Public Class SnapshotTests
     End Function
 
     Private Shared Function Rows(table As String) As List(Of String)
-        Return QueryColumn("SELECT " & Copied.Replace(",", "||'|'||") & " FROM " & table & " ORDER BY R1SN11")
+        Return QueryColumn("SELECT COALESCE(" & Copied.Replace(",", ",'NULL')||'|'||COALESCE(") & ",'NULL') AS r FROM " & table & " ORDER BY R1SN11")
     End Function
 
     <Fact>
@@ -30,6 +30,7 @@ Public Class SnapshotTests
         ExecuteSql("DELETE FROM MasterTable")
         ExecuteSql("DELETE FROM RFIDItemBase")
         Dim source As String = NewSource(
+            "INSERT INTO MasterTable VALUES ('0700','SN0','M0','RES0',NULL,1,NULL,'Cust0',NULL,'C0','M0','B0',NULL,2,'G','H',3,NULL,20240430,NULL,20240430,900,NULL);" &
             "INSERT INTO MasterTable VALUES ('0800','SN1','M1','RES1',3,1.5,2.5,'Cust','7','Comp','Modl','Btpn',10.25,20.5,'A','B',30,40,20240501,1000,20240502,1100,1);" &
             "INSERT INTO MasterTable VALUES ('0900','SN2','M2','RES2',4,0,1,'O''Neil','8','C2','M2','B2',11,21,'C','D',31,41,20240503,1200,20240504,1300,2);" &
             "INSERT INTO RFIDItemBase VALUES ('1000','SN3','M3','RES3',5,2,3,'Cust3','9','C3','M3','B3',12,22,'E','F',32,42,20240505,1400,20240506,1500,3);")
@@ -37,11 +38,12 @@ Public Class SnapshotTests
         manager.Startup()
         Try
             manager.PerformDataSnapshotNow()
-            Assert.True(WaitFor(Function() Rows("MasterTable").Count = 2 AndAlso Rows("RFIDItemBase").Count = 1))
+            Assert.True(WaitFor(Function() Rows("MasterTable").Count = 3 AndAlso Rows("RFIDItemBase").Count = 1))
         Finally
             manager.Shutdown(5000)
         End Try
-        Assert.Equal({"0800|SN1|M1|RES1|Cust|1.5|2.5|Comp|Modl|Btpn|3|10.25|20.5|A|B|30.0|40.0|20240501|1000|20240502|1100",
+        Assert.Equal({"0700|SN0|M0|RES0|Cust0|1.0|NULL|C0|M0|B0|NULL|NULL|2.0|G|H|3.0|NULL|20240430|NULL|20240430|900",
+                      "0800|SN1|M1|RES1|Cust|1.5|2.5|Comp|Modl|Btpn|3|10.25|20.5|A|B|30.0|40.0|20240501|1000|20240502|1100",
                       "0900|SN2|M2|RES2|O'Neil|0.0|1.0|C2|M2|B2|4|11.0|21.0|C|D|31.0|41.0|20240503|1200|20240504|1300"}, Rows("MasterTable"))
         Assert.Equal({"1000|SN3|M3|RES3|Cust3|2.0|3.0|C3|M3|B3|5|12.0|22.0|E|F|32.0|42.0|20240505|1400|20240506|1500"}, Rows("RFIDItemBase"))
     End Sub

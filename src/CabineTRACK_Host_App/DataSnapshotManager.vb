@@ -511,25 +511,25 @@ Public Class DataSnapshotManager
       Public Property R1RN11 As String
       Public Property R1MR11 As String
       Public Property R1RESNum As String
-      Public Property R1ONLL As Double
-      Public Property R1ONHL As Double
+      Public Property R1ONLL As Double?
+      Public Property R1ONHL As Double?
       Public Property R1CUST As String
       Public Property R1COMP As String
       Public Property R1MODL As String
       Public Property R1BTPN As String
-      Public Property R1QTY As Integer
-      Public Property R1PNWD As Double
-      Public Property R1PNLN As Double
+      Public Property R1QTY As Integer?
+      Public Property R1PNWD As Double?
+      Public Property R1PNLN As Double?
       Public Property R1PNWA As String
       Public Property R1PNLA As String
-      Public Property R1DRWD As Double
-      Public Property R1DRLN As Double
-      Public Property R1JOB As Integer
-      Public Property R1CRDT As Integer
-      Public Property R1CRTM As Integer
-      Public Property R1LDDT As Integer
-      Public Property R1LDTM As Integer
-      Public Property R1PRCD As Integer
+      Public Property R1DRWD As Double?
+      Public Property R1DRLN As Double?
+      Public Property R1JOB As Integer?
+      Public Property R1CRDT As Integer?
+      Public Property R1CRTM As Integer?
+      Public Property R1LDDT As Integer?
+      Public Property R1LDTM As Integer?
+      Public Property R1PRCD As Integer?
    End Class
 
 #End Region
