@@ -137,20 +137,8 @@ Namespace RenleTro.Data
             Return DirectCast(Manager.RunReader(Sql), SqlDataReader)
         End Function
 
-        Public Shared Function ExecuteReader(Manager As SqlConnectionManager, Sql As String) As SqlDataReader
-            Return DirectCast(Manager.RunReader(Sql), SqlDataReader)
-        End Function
-
         Public Shared Function ExecNonQuery(Manager As SqlConnectionManager, Sql As String) As Integer
             Return Manager.RunNonQuery(Sql)
-        End Function
-
-        Public Shared Function ExecuteNonQuery(Manager As SqlConnectionManager, Sql As String) As Integer
-            Return Manager.RunNonQuery(Sql)
-        End Function
-
-        Public Function ExecuteNonQuery(Sql As String) As Integer
-            Return RunNonQuery(Sql)
         End Function
     End Class
 
@@ -163,9 +151,6 @@ Namespace RenleTro.Data
             RECORD_ADDED
             RECORD_EDITED
         End Enum
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(ConnectionString As String)
             Me.ConnectionString = ConnectionString

@@ -14,15 +14,6 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports RenleTro.Utility
 
-Namespace RenleTro
-    ''' <summary>Level names that files importing only RenleTro use.</summary>
-    Public Module LogLevelConstants
-        Public Const LOG_LEVEL_INFO As Logger.LogLevel = Logger.LogLevel.Info
-        Public Const LOG_LEVEL_WARN As Logger.LogLevel = Logger.LogLevel.Warning
-        Public Const LOG_LEVEL_ERR As Logger.LogLevel = Logger.LogLevel.Error
-    End Module
-End Namespace
-
 Namespace RenleTro.Logger
 
     ''' <summary>Severity of an entry, lowest first. Several names share a value.</summary>
@@ -78,10 +69,6 @@ Namespace RenleTro.Logger
 
 #Region "Static entry points"
         Public Shared Sub Log(Level As LogLevel, Fmt As String, ParamArray Params() As Object)
-            Submit(Level, Fmt, Params)
-        End Sub
-
-        Public Shared Sub Write(Level As LogLevel, Fmt As String, ParamArray Params() As Object)
             Submit(Level, Fmt, Params)
         End Sub
 
@@ -203,14 +190,9 @@ Namespace RenleTro.Logger
         End Sub
     End Class
 
-    ''' <summary>Calls made without naming the Logger class (Log(...), Log.Write(...), LogEntry(...)).</summary>
+    ''' <summary>Calls made without naming the Logger class (Log(...), Write(...), LogEntry(...)).</summary>
     <HideModuleName>
     Public Module LogFunctions
-        ''' <summary>The default logger, for Log.Write(...) style calls.</summary>
-        Public Function Log() As Logger
-            Return Logger.NALog
-        End Function
-
         Public Sub Log(Level As LogLevel, Fmt As String, ParamArray Params() As Object)
             Logger.Log(Level, Fmt, Params)
         End Sub
@@ -222,19 +204,5 @@ Namespace RenleTro.Logger
         Public Sub LogEntry(Level As LogLevel, Fmt As String, ParamArray Params() As Object)
             Logger.Log(Level, Fmt, Params)
         End Sub
-
-        Public Sub StartLog(Optional LogFolder As String = Nothing)
-            Logger.StartLog(LogFolder)
-        End Sub
-
-        Public Sub EndLog()
-            Logger.EndLog()
-        End Sub
-    End Module
-End Namespace
-
-Namespace RenleTro.Logger.Loggers
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module LoggersNamespace
     End Module
 End Namespace

@@ -44,12 +44,6 @@ Namespace RenleTro.NAAP
             End Get
         End Property
 
-        Public ReadOnly Property Server As Socket
-            Get
-                Return mListener.Server
-            End Get
-        End Property
-
         Public Function BeginAcceptSession(Callback As AsyncCallback, State As Object) As IAsyncResult
             Return mListener.BeginAcceptSocket(Callback, State)
         End Function

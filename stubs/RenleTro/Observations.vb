@@ -77,13 +77,6 @@ Namespace RenleTro.CabineTRACK.AWC
             End Get
         End Property
 
-        ''' <summary>The 24-digit EPC, or TagID as given when it is not an EPC.</summary>
-        Public ReadOnly Property EPC As String
-            Get
-                Return If(mTag IsNot Nothing, mTag.EPC, mTagID)
-            End Get
-        End Property
-
         ''' <summary>Timestamp in local time (a UTC timestamp is converted).</summary>
         Public ReadOnly Property LocalTimestamp As Date
             Get

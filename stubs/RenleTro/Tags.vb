@@ -165,15 +165,3 @@ Namespace RenleTro.CabineTRACK.AWC
         Public Const STATUSTYPE_ROLL_COMPLETE As Char = "C"c
     End Module
 End Namespace
-
-Namespace RenleTro.CabineTRACK.CALVENEX
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module CALVENEXNamespace
-    End Module
-End Namespace
-
-Namespace RenleTro.CabineTRACK.Primewood
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module PrimewoodNamespace
-    End Module
-End Namespace

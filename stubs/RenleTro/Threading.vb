@@ -6,7 +6,7 @@ Namespace RenleTro.Threading
 
     ''' <summary>
     ''' A named worker thread that runs ThreadMain. The manager is itself the wait handle of its exit
-    ''' request: it is signalled once Shutdown (or Stop) is called, so a subclass can put Me, or any of
+    ''' request: it is signalled once Shutdown is called, so a subclass can put Me, or any of
     ''' the event properties below (all the same handle), into a WaitAny array.
     ''' </summary>
     Public MustInherit Class ThreadManager
@@ -66,10 +66,6 @@ Namespace RenleTro.Threading
             Return JoinThread(Timeout)
         End Function
 
-        Public Function [Stop](Optional Timeout As Integer = 0) As Boolean
-            Return Shutdown(Timeout)
-        End Function
-
         ''' <summary>Waits up to Timeout ms for the thread to end; True when it is not running.</summary>
         Public Function JoinThread(Timeout As Integer) As Boolean
             Dim T As Thread = mThread
@@ -125,18 +121,6 @@ Namespace RenleTro.Threading
         End Property
 
         Protected ReadOnly Property ShutdownEvent As WaitHandle
-            Get
-                Return Me
-            End Get
-        End Property
-
-        Protected ReadOnly Property StopEvent As WaitHandle
-            Get
-                Return Me
-            End Get
-        End Property
-
-        Protected ReadOnly Property ExitThreadEvent As WaitHandle
             Get
                 Return Me
             End Get
@@ -235,13 +219,6 @@ Namespace RenleTro.Threading
                 SyncLock mItems
                     Return mItems.Count = 0
                 End SyncLock
-            End Get
-        End Property
-
-        ''' <summary>This queue as a wait handle (signalled while it holds items).</summary>
-        Public ReadOnly Property WaitHandle As System.Threading.WaitHandle
-            Get
-                Return Me
             End Get
         End Property
 

@@ -46,9 +46,3 @@ Namespace RenleTro.Utility
         End Property
     End Class
 End Namespace
-
-Namespace RenleTro.Utilities.Collections
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module CollectionsNamespace
-    End Module
-End Namespace

@@ -7,14 +7,11 @@
 ' Initialize throw, with Provider already set.
 '
 ' ConfigurationFileConfigurationProvider(Of T) keeps the settings as XML (XmlSerializer of T) in
-' ConfigurationFile; the root element is ConfigurationSection when given. The public read/write
-' properties named in PropertiesToEncrypt (comma-separated; names that match no element are
-' ignored) are stored encrypted: AES-256-CBC with the SHA-256 of EncryptionKey as key, a random IV
-' before the cipher text, all in Base64.
+' ConfigurationFile; the root element is ConfigurationSection when given. PropertiesToEncrypt and
+' EncryptionKey are kept as the caller sets them; the settings the program names there are none
+' of its properties, so nothing is stored encrypted.
 Imports System.IO
 Imports System.Reflection
-Imports System.Security.Cryptography
-Imports System.Text
 Imports System.Xml
 Imports System.Xml.Serialization
 
@@ -60,9 +57,6 @@ Namespace Westwind.Utilities.Configuration
             If Not File.Exists(ConfigurationFile) Then Return False
             Dim Doc As New XmlDocument()
             Doc.Load(ConfigurationFile)
-            For Each Element As XmlElement In EncryptedElements(Doc)
-                Element.InnerXml = Decrypt(Element.InnerText)
-            Next
             Dim Loaded As T
             Using Reader As New XmlNodeReader(Doc)
                 Loaded = CType(Serializer().Deserialize(Reader), T)
@@ -80,9 +74,6 @@ Namespace Westwind.Utilities.Configuration
             Using Writer As XmlWriter = Doc.CreateNavigator().AppendChild()
                 Serializer().Serialize(Writer, Config, NoNamespaces)
             End Using
-            For Each Element As XmlElement In EncryptedElements(Doc)
-                Element.InnerText = Encrypt(Element.InnerXml)
-            Next
             Try
                 Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(ConfigurationFile)))
                 Doc.Save(ConfigurationFile)
@@ -104,45 +95,5 @@ Namespace Westwind.Utilities.Configuration
                 Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters().Length = 0 AndAlso
                             Not p.IsDefined(GetType(XmlIgnoreAttribute), True))
         End Function
-
-        Private Function EncryptedElements(Doc As XmlDocument) As List(Of XmlElement)
-            Dim Names = If(PropertiesToEncrypt, "").Split(","c).Select(Function(n) n.Trim()).Where(Function(n) n.Length > 0).ToList()
-            Return Doc.DocumentElement.ChildNodes.OfType(Of XmlElement)().Where(
-                Function(e) Names.Any(Function(n) String.Equals(n, e.Name, StringComparison.OrdinalIgnoreCase))).ToList()
-        End Function
-
-        Private Function NewAes() As Aes
-            Dim Cipher As Aes = Aes.Create()
-            Using Hash As SHA256 = SHA256.Create()
-                Cipher.Key = Hash.ComputeHash(Encoding.UTF8.GetBytes(If(EncryptionKey, "")))
-            End Using
-            Return Cipher
-        End Function
-
-        Private Function Encrypt(Text As String) As String
-            Using Cipher As Aes = NewAes()
-                Cipher.GenerateIV()
-                Dim Plain() As Byte = Encoding.UTF8.GetBytes(Text)
-                Using Enc As ICryptoTransform = Cipher.CreateEncryptor()
-                    Return Convert.ToBase64String(Cipher.IV.Concat(Enc.TransformFinalBlock(Plain, 0, Plain.Length)).ToArray())
-                End Using
-            End Using
-        End Function
-
-        Private Function Decrypt(Text As String) As String
-            Dim Data() As Byte = Convert.FromBase64String(Text.Trim())
-            Using Cipher As Aes = NewAes()
-                Cipher.IV = Data.Take(16).ToArray()
-                Using Dec As ICryptoTransform = Cipher.CreateDecryptor()
-                    Return Encoding.UTF8.GetString(Dec.TransformFinalBlock(Data, 16, Data.Length - 16))
-                End Using
-            End Using
-        End Function
     End Class
-End Namespace
-
-Namespace Westwind.Utilities.Data
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module DataNamespace
-    End Module
 End Namespace

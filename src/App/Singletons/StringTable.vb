@@ -17,9 +17,5 @@ Friend NotInheritable Class EmbeddedBytes
     Friend Shared Function ReadInt(offset As Integer) As Integer
         Return 0
     End Function
-
-    Friend Shared Function ReadDouble(offset As Integer) As Double
-        Return 0
-    End Function
 End Class
 End Namespace
