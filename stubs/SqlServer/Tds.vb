@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft SQL Server (test/dev only): the TDS side of one client connection -
 ' packets, PRELOGIN, LOGIN7 (SQL login, any user and password), SQL batches, RPC (sp_executesql
-' with its parameters), ATTENTION, and the reply tokens (COLMETADATA, ROW, DONE, ERROR).
+' with its nvarchar parameters), ATTENTION, and the reply tokens (COLMETADATA, ROW, DONE, ERROR).
 Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -176,23 +176,17 @@ Friend Class TdsSession
 #End Region
 
 #Region "Statements"
-    ''' <summary>Runs a batch (or the statement of sp_executesql when isRpc) and builds the reply.</summary>
+    ''' <summary>Runs a statement (of a batch, or of sp_executesql when isRpc) and builds the reply.</summary>
     Private Function Execute(sql As String, params As Dictionary(Of String, Object), isRpc As Boolean) As Byte()
         Dim w = NewWriter()
         Try
-            Dim statements = TSql.Translate(sql)
             SyncLock DbLock
-                For i = 0 To statements.Count - 1
-                    Dim more = If(isRpc OrElse i < statements.Count - 1, DONE_MORE, 0US)
-                    RunStatement(w, statements(i), params, If(isRpc, TOK_DONEINPROC, TOK_DONE), more)
-                Next
+                RunStatement(w, TSql.Translate(sql), params, If(isRpc, TOK_DONEINPROC, TOK_DONE), If(isRpc, DONE_MORE, 0US))
             End SyncLock
             If isRpc Then
                 w.Write(CByte(&H79))   ' RETURNSTATUS
                 w.Write(0)
                 WriteDone(w, TOK_DONEPROC, 0, 0, 0)
-            ElseIf statements.Count = 0 Then
-                WriteDone(w, TOK_DONE, 0, 0, 0)
             End If
         Catch ex As Exception
             WriteError(w, 50000, 16, ErrorText(ex))
@@ -330,7 +324,7 @@ Friend Class TdsSession
             want = ColKind.VarBinary
         ElseIf values.Count > 0 AndAlso values.All(Function(v) TypeOf v Is String AndAlso
                                                    Regex.IsMatch(CStr(v), "^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?$")) Then
-            want = ColKind.DateTime   ' e.g. SELECT GETDATE(): no declared type, but date text
+            want = ColKind.DateTime   ' an expression: no declared type, but date text
         ElseIf values.Count = 0 OrElse TypeOf values(0) Is String Then
             want = ColKind.NVarChar
         ElseIf TypeOf values(0) Is Long Then
@@ -440,7 +434,7 @@ Friend Class TdsSession
 #End Region
 
 #Region "RPC"
-    ''' <summary>sp_executesql (by id 10 or by name); other procedures are answered with an error.</summary>
+    ''' <summary>sp_executesql (sent by its id, 10); other procedures are answered with an error.</summary>
     Private Function Rpc(msg As Byte()) As Byte()
         Try
             Dim rd As New PacketReader(msg, HeadersEnd(msg))
@@ -454,27 +448,17 @@ Friend Class TdsSession
                 args.Add(New KeyValuePair(Of String, Object)(name, rd.TypedValue()))
             End While
 
-            If proc = "#10" OrElse proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
+            If proc = "#10" Then
                 Dim params As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
                 For Each a In args.Skip(2)
-                    params(If(a.Key.StartsWith("@"), a.Key, "@" & a.Key)) = ToSqliteValue(a.Value)
+                    params(If(a.Key.StartsWith("@"), a.Key, "@" & a.Key)) = a.Value
                 Next
                 Return Execute(CStr(args(0).Value), params, True)
-            ElseIf proc.Equals("sp_reset_connection", StringComparison.OrdinalIgnoreCase) Then
-                Return DoneOnly(TOK_DONEPROC, 0)
             End If
             Return ErrorReply("Could not find stored procedure '" & proc & "' (the SQL Server stand-in runs sp_executesql only).", TOK_DONEPROC)
         Catch ex As Exception
             Return ErrorReply(ErrorText(ex), TOK_DONEPROC)
         End Try
-    End Function
-
-    ''' <summary>Dates are stored as text 'yyyy-MM-dd HH:mm:ss.fff', booleans as 0/1.</summary>
-    Private Shared Function ToSqliteValue(v As Object) As Object
-        If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", Inv)
-        If TypeOf v Is Boolean Then Return If(CBool(v), 1L, 0L)
-        If TypeOf v Is TimeSpan Then Return v.ToString()
-        Return v
     End Function
 
     ''' <summary>Reads the parameters of an RPC request.</summary>
@@ -507,96 +491,15 @@ Friend Class TdsSession
             Return Encoding.Unicode.GetString(Take(byteCount))
         End Function
 
-        ''' <summary>Partially length-prefixed (MAX) data; Nothing for NULL.</summary>
-        Private Function Plp() As Byte()
-            Dim total = BitConverter.ToUInt64(Take(8), 0)
-            If total = ULong.MaxValue Then Return Nothing
-            Dim ms As New MemoryStream
-            Do
-                Dim n = BitConverter.ToInt32(Take(4), 0)
-                If n = 0 Then Return ms.ToArray()
-                ms.Write(Take(n), 0, n)
-            Loop
-        End Function
-
-        ''' <summary>Little-endian unsigned integer of n bytes.</summary>
-        Private Function Unsigned(n As Integer) As Long
-            Dim b = Take(n)
-            Dim v = 0L
-            For i = n - 1 To 0 Step -1
-                v = (v << 8) Or b(i)
-            Next
-            Return v
-        End Function
-
-        ''' <summary>TYPE_INFO followed by the value.</summary>
+        ''' <summary>TYPE_INFO followed by the value: the program sends nvarchar parameters only.</summary>
         Public Function TypedValue() As Object
             Dim t = UInt8()
-            Select Case t
-                Case &H26, &H68, &H6D, &H6F, &H6E, &H24   ' INTN BITN FLTN DATETIMN MONEYN GUID
-                    UInt8()
-                    Dim len = UInt8()
-                    If len = 0 Then Return DBNull.Value
-                    Dim b = Take(len)
-                    Select Case t
-                        Case &H26
-                            Select Case len
-                                Case 1 : Return CLng(b(0))
-                                Case 2 : Return CLng(BitConverter.ToInt16(b, 0))
-                                Case 4 : Return CLng(BitConverter.ToInt32(b, 0))
-                                Case Else : Return BitConverter.ToInt64(b, 0)
-                            End Select
-                        Case &H68 : Return b(0) <> 0
-                        Case &H6D : Return If(len = 4, CDbl(BitConverter.ToSingle(b, 0)), BitConverter.ToDouble(b, 0))
-                        Case &H6F
-                            If len = 4 Then Return SqlEpoch.AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
-                            Return SqlEpoch.AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3))
-                        Case &H6E
-                            If len = 4 Then Return BitConverter.ToInt32(b, 0) / 10000.0
-                            Return ((CLng(BitConverter.ToInt32(b, 0)) << 32) Or BitConverter.ToUInt32(b, 4)) / 10000.0
-                        Case Else : Return New Guid(b).ToString()
-                    End Select
-                Case &H6A, &H6C   ' DECIMALN NUMERICN
-                    UInt8()
-                    UInt8()   ' precision
-                    Dim scale = UInt8()
-                    Dim len = UInt8()
-                    If len = 0 Then Return DBNull.Value
-                    Dim positive = UInt8() = 1
-                    Dim mag(15) As Byte
-                    Array.Copy(Take(len - 1), mag, len - 1)
-                    Return CDbl(New Decimal(BitConverter.ToInt32(mag, 0), BitConverter.ToInt32(mag, 4),
-                                            BitConverter.ToInt32(mag, 8), Not positive, scale))
-                Case &HE7, &HEF, &HA7, &HAF, &HA5, &HAD   ' NVARCHAR NCHAR VARCHAR CHAR VARBINARY BINARY
-                    Dim maxLen = UInt16()
-                    Dim isText = t <> &HA5 AndAlso t <> &HAD
-                    If isText Then Take(5)   ' collation
-                    Dim data As Byte()
-                    If maxLen = &HFFFF Then
-                        data = Plp()
-                    Else
-                        Dim len = UInt16()
-                        data = If(len = &HFFFF, Nothing, Take(len))
-                    End If
-                    If data Is Nothing Then Return DBNull.Value
-                    If Not isText Then Return data
-                    Return If(t = &HE7 OrElse t = &HEF, Encoding.Unicode.GetString(data), Encoding.GetEncoding(1252).GetString(data))
-                Case &H28   ' DATE
-                    Dim len = UInt8()
-                    If len = 0 Then Return DBNull.Value
-                    Return New Date(Unsigned(3) * TimeSpan.TicksPerDay).ToString("yyyy-MM-dd", Inv)
-                Case &H29, &H2A, &H2B   ' TIME DATETIME2 DATETIMEOFFSET
-                    Dim scale = UInt8()
-                    Dim len = UInt8()
-                    If len = 0 Then Return DBNull.Value
-                    Dim time = Unsigned(If(scale <= 2, 3, If(scale <= 4, 4, 5))) * CLng(Math.Pow(10, 7 - scale))
-                    If t = &H29 Then Return New TimeSpan(time)
-                    Dim d = New Date(Unsigned(3) * TimeSpan.TicksPerDay + time)
-                    If t = &H2B Then d = d.AddMinutes(BitConverter.ToInt16(Take(2), 0))
-                    Return d
-                Case Else
-                    Throw New NotSupportedException("Parameter type 0x" & t.ToString("X2") & " is not supported by the SQL Server stand-in.")
-            End Select
+            If t <> &HE7 Then Throw New NotSupportedException("Parameter type 0x" & t.ToString("X2") & " is not supported by the SQL Server stand-in.")
+            UInt16()   ' maximum length
+            Take(5)    ' collation
+            Dim len = UInt16()
+            If len = &HFFFF Then Return DBNull.Value
+            Return Encoding.Unicode.GetString(Take(len))
         End Function
     End Class
 #End Region
