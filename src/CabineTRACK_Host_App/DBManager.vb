@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports RenleTro.CabineTRACK.CWS
 Imports RenleTro.Data
@@ -14,12 +13,10 @@ Public Class DBManager
 #Region "Singleton Code"
     Protected Sub New()
         m_Connected = True
-        m_DebugLogPath = IO.Path.Combine(log_dir, "DB")
+        m_DebugLogPath = IO.Path.Combine(Configuration.AppSettings(Of ApplicationFolderSettings).Current.LogFolder, "DB")
     End Sub
     Private m_Connected As Boolean
     Private ReadOnly m_DebugLogPath As String
-    Private ReadOnly log_dir As String = Path.GetFullPath(Path.Combine(My.Application.Info.DirectoryPath,
-                                                                       "Logs"))
 
     Private Shared Instance As DBManager = New DBManager
 

@@ -16,7 +16,7 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' VB runs this initializer before the constructor body, so the value read here lasts only
-    ''' until New assigns the Launch_NoWindow setting; the ReadInt call itself still runs on every
+    ''' until New assigns the MinimizeToSysTray setting; the ReadInt call itself still runs on every
     ''' construction.
     ''' </summary>
     Private _featureEnabled As Boolean = Global.App.Singletons.EmbeddedBytes.ReadInt(3936) <> 0

@@ -138,9 +138,6 @@ Public Class frmOptions
         Me.txtFromAddress.Text = COptions.GetInstance.FromAddress.Trim()
         Me.txtToAddress.Text = COptions.GetInstance.ToAddress.Trim()
         Me.txtSubject.Text = COptions.GetInstance.EmailSubject.Trim()
-        Me.txtRFIDExportDbConnStr.Text = My.Settings.RFIDExportSqlConnectionString
-        Me.txtSnapshotSrcConnStr.Text = My.Settings.SnapshotSrcSqlConnectionString
-        Me.txtSnapshotDstConnStr.Text = My.Settings.SnapshotDstSqlConnectionString
 
         ' Setting Checked above raises CheckedChanged only when the value changes. This call also
         ' covers the case where it stayed the same.
@@ -184,9 +181,6 @@ Public Class frmOptions
         COptions.GetInstance.FromAddress = Me.txtFromAddress.Text.Trim()
         COptions.GetInstance.ToAddress = Me.txtToAddress.Text.Trim()
         COptions.GetInstance.EmailSubject = Me.txtSubject.Text.Trim()
-        My.Settings.RFIDExportSqlConnectionString = Me.txtRFIDExportDbConnStr.Text.Trim()
-        My.Settings.SnapshotSrcSqlConnectionString = Me.txtSnapshotSrcConnStr.Text.Trim()
-        My.Settings.SnapshotDstSqlConnectionString = Me.txtSnapshotDstConnStr.Text.Trim()
         COptions.GetInstance.Save()
     End Sub
 
