@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 
 ''' <summary>
 ''' App's shared constructor loads AppConfig.xml once per process, so it is run the way the program

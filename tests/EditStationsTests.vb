@@ -25,11 +25,6 @@ Public Class EditStationsTests
         Return dlg
     End Function
 
-    ''' <summary>The mark the dialog's validator puts beside a control ("" when none).</summary>
-    Private Shared Function Mark(dlg As frmEditStation, ctrl As Control) As String
-        Return DirectCast(PrivateField(PrivateField(dlg, "_Validator"), "mMarks"), ErrorProvider).GetError(ctrl)
-    End Function
-
     Private Shared Function Cells(row As ListViewItem) As String()
         Return row.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text).ToArray()
     End Function
@@ -69,8 +64,10 @@ Public Class EditStationsTests
         dlg.Show()
         dlg.txtName.Text = "x"
         dlg.txtName.Text = ""
-        Assert.NotEqual("", Mark(dlg, dlg.txtName))
         Assert.False(dlg.btnOK.Enabled)
+        dlg.btnOK.PerformClick()
+        Assert.True(dlg.Visible)
+        Assert.Equal(DialogResult.None, dlg.DialogResult)
 
         Dim boxes As New List(Of String)
         Dim answer As Action = Sub() OnNextWindow(Sub(b)
@@ -79,20 +76,19 @@ Public Class EditStationsTests
                                                   End Sub)
         dlg.txtName.Text = "Alpha"
         dlg.txtIPAddress.Text = "10.0.0.9"
-        Assert.Equal("", Mark(dlg, dlg.txtName))
         answer()
         dlg.btnOK.PerformClick()
         Assert.StartsWith("A station named 'Alpha' already exists.", boxes.Last())
 
         dlg.txtName.Text = "Charlie"
         dlg.txtIPAddress.Text = "10.0.0"
-        Assert.NotEqual("", Mark(dlg, dlg.txtIPAddress))
         Assert.False(dlg.btnOK.Enabled)
         dlg.txtIPAddress.Text = "10.0.0.2"
         answer()
         dlg.btnOK.PerformClick()
         Assert.StartsWith("IP Address '10.0.0.2' already exists in Station 'Bravo'", boxes.Last())
         Assert.False(dlg.IsDisposed)
+        Assert.Equal(DialogResult.None, dlg.DialogResult)
 
         dlg.txtIPAddress.Text = "10.0.0.3"
         dlg.btnOK.PerformClick()

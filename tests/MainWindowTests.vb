@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Threading.Tasks
 Imports CabineTRACK_Host_App
 
 ''' <summary>

@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports CabineTRACK_Host_App
 
 ''' <summary>
