@@ -499,7 +499,7 @@ Friend Class TdsSession
             Take(5)    ' collation
             Dim len = UInt16()
             If len = &HFFFF Then Return DBNull.Value
-            Return Encoding.Unicode.GetString(Take(len))
+            Return Unicode(len)
         End Function
     End Class
 #End Region
