@@ -149,7 +149,7 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub SendTestEmailArrivesAtTheSmtpServer()
-        Dim mailLog As String = EnsureSmtpServer()
+        EnsureSmtpServer()
         Dim subject As String = "Options test " & Guid.NewGuid().ToString("N")
         Dim dlg As frmOptions = OpenOptions()
         dlg.tvwOptions.SelectedNode = dlg.tvwOptions.Nodes("tvnEmailNotification")
@@ -165,7 +165,7 @@ Public Class OptionsTests
                      End Sub)
         dlg.btnSendTestEmail.PerformClick()
         Assert.StartsWith("Send Test Email: ", box)
-        Dim mail As Func(Of String) = Function() File.ReadAllText(mailLog).Split({"END MESSAGE"}, StringSplitOptions.None).FirstOrDefault(Function(m) m.Contains(subject))
+        Dim mail As Func(Of String) = Function() ReadMailLog().Split({"END MESSAGE"}, StringSplitOptions.None).FirstOrDefault(Function(m) m.Contains(subject))
         Assert.True(WaitFor(Function() mail() IsNot Nothing))
         Assert.Contains("From: host@example.com", mail())
         Assert.Contains("To: ops@example.com", mail())
@@ -182,6 +182,7 @@ Friend Class SwitchedDatabase
     Implements IDisposable
 
     Private ReadOnly _listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+    Private ReadOnly _passedThrough As New Collections.Concurrent.ConcurrentBag(Of Net.Sockets.TcpClient)
     Public IsUp As Boolean
     Public ReadOnly DataSource As String
 
@@ -198,6 +199,8 @@ Friend Class SwitchedDatabase
                                                                Continue While
                                                            End If
                                                            Dim server As New Net.Sockets.TcpClient("127.0.0.1", sqlPort)
+                                                           _passedThrough.Add(client)
+                                                           _passedThrough.Add(server)
                                                            client.GetStream().CopyToAsync(server.GetStream()).ContinueWith(Sub(t) server.Close())
                                                            server.GetStream().CopyToAsync(client.GetStream()).ContinueWith(Sub(t) client.Close())
                                                        End While
@@ -208,5 +211,10 @@ Friend Class SwitchedDatabase
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _listener.Stop()
+        ' Open sockets with reads pending would be closed only when xunit unloads the tests' AppDomain,
+        ' which Mono's exit then sometimes waits for without end.
+        For Each c As Net.Sockets.TcpClient In _passedThrough
+            c.Close()
+        Next
     End Sub
 End Class
