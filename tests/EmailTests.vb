@@ -8,7 +8,7 @@ Public Class EmailTests
 
     <Fact>
     Public Sub AStationGoingOnAndOffLineIsMailedOnlyWhenMailIsEnabled()
-        Dim MailLog As String = EnsureSmtpServer()
+        EnsureSmtpServer()
         Dim Subject As String = "Station change " & Guid.NewGuid().ToString("N")
         Dim Changes As New Collections.Concurrent.ConcurrentQueue(Of String)
         Dim Mgr As TestStationManager = TestStationManager.Create({"StnQuiet", "Quiet line", "127.0.8.5", ""}, {"StnLoud", "Loud line", "127.0.8.6", ""})
@@ -31,7 +31,7 @@ Public Class EmailTests
                 .Email_Enabled = True
                 OnAndOffLine("127.0.8.6", "StnLoud")
             End With
-            Dim Mails = Function() File.ReadAllText(MailLog).Split({"END MESSAGE"}, StringSplitOptions.None).Where(Function(m) m.Contains(Subject)).ToList()
+            Dim Mails = Function() ReadMailLog().Split({"END MESSAGE"}, StringSplitOptions.None).Where(Function(m) m.Contains(Subject)).ToList()
             Assert.True(WaitFor(Function() Mails().Count = 2))
             Assert.All(Mails(), Sub(m) Assert.True(m.Contains("From: host@example.com") AndAlso m.Contains("To: ops@example.com") AndAlso m.Contains("StnLoud") AndAlso m.Contains("Loud line"), m))
         Finally

@@ -51,7 +51,13 @@ Public Class ExportTests
         SendTags({Tag})
         Assert.True(WaitFor(Function() QueryColumn("SELECT TagId FROM TagHistory WHERE TagId = '" & Tag & "'").Count = 1))
         Dim LogFolder As String = Path.Combine(ConnectionStrings.GetLocalDataPath(), "DbLogs")
-        Assert.True(WaitFor(Function() Directory.Exists(LogFolder) AndAlso Directory.GetFiles(LogFolder, "DBException-*").Any(Function(f) File.ReadAllText(f).Contains(Tag))))
+        ' Read as the program's writer shares the file: a plain read makes an append made meanwhile fail.
+        Dim Logged = Function(f As String)
+                         Using Reader As New StreamReader(New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                             Return Reader.ReadToEnd().Contains(Tag)
+                         End Using
+                     End Function
+        Assert.True(WaitFor(Function() Directory.Exists(LogFolder) AndAlso Directory.GetFiles(LogFolder, "DBException-*").Any(Logged)))
     End Sub
 
     <Fact>

@@ -84,6 +84,13 @@ Public Module TestEnvironment
         Return _mailLog
     End Function
 
+    ''' <summary>What aiosmtpd has printed so far, read under the lock that its output is written under.</summary>
+    Public Function ReadMailLog() As String
+        SyncLock Started
+            Return File.ReadAllText(EnsureSmtpServer())
+        End SyncLock
+    End Function
+
     ''' <summary>Waits up to the given time for a condition the program reaches on its own threads.</summary>
     Public Function WaitFor(condition As Func(Of Boolean), Optional milliseconds As Integer = 10000) As Boolean
         Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
