@@ -31,7 +31,7 @@ Public Class EmailTests
                 .Email_Enabled = True
                 OnAndOffLine("127.0.8.6", "StnLoud")
             End With
-            Dim Mails = Function() ReadMailLog().Split({"END MESSAGE"}, StringSplitOptions.None).Where(Function(m) m.Contains(Subject)).ToList()
+            Dim Mails = Function() ReceivedMails(Subject)
             Assert.True(WaitFor(Function() Mails().Count = 2))
             Assert.All(Mails(), Sub(m) Assert.True(m.Contains("From: host@example.com") AndAlso m.Contains("To: ops@example.com") AndAlso m.Contains("StnLoud") AndAlso m.Contains("Loud line"), m))
         Finally

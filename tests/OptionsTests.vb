@@ -165,7 +165,7 @@ Public Class OptionsTests
                      End Sub)
         dlg.btnSendTestEmail.PerformClick()
         Assert.StartsWith("Send Test Email: ", box)
-        Dim mail As Func(Of String) = Function() ReadMailLog().Split({"END MESSAGE"}, StringSplitOptions.None).FirstOrDefault(Function(m) m.Contains(subject))
+        Dim mail As Func(Of String) = Function() ReceivedMails(subject).FirstOrDefault()
         Assert.True(WaitFor(Function() mail() IsNot Nothing))
         Assert.Contains("From: host@example.com", mail())
         Assert.Contains("To: ops@example.com", mail())

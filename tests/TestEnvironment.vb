@@ -84,10 +84,10 @@ Public Module TestEnvironment
         Return _mailLog
     End Function
 
-    ''' <summary>What aiosmtpd has printed so far, read under the lock that its output is written under.</summary>
-    Public Function ReadMailLog() As String
+    ''' <summary>The mail aiosmtpd has printed so far with the given text in it, read under the lock that its output is written under.</summary>
+    Public Function ReceivedMails(text As String) As List(Of String)
         SyncLock Started
-            Return File.ReadAllText(EnsureSmtpServer())
+            Return File.ReadAllText(EnsureSmtpServer()).Split({"END MESSAGE"}, StringSplitOptions.None).Where(Function(m) m.Contains(text)).ToList()
         End SyncLock
     End Function
 
