@@ -3,8 +3,20 @@ Imports CabineTRACK_Host_App
 ''' <summary>
 ''' DataSnapshotManager's thread: it copies the snapshot tables from the ODBC source (the SQLite3 ODBC
 ''' driver on a file made from db/SnapshotSource.sql) to the SQL stand-in, and purges expired rows.
+''' Its thread runs under a culture whose date separator is not "/".
 ''' </summary>
 Public Class SnapshotTests
+    Implements IDisposable
+
+    Private ReadOnly _culture As Globalization.CultureInfo = Globalization.CultureInfo.DefaultThreadCurrentCulture
+
+    Public Sub New()
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = _culture
+    End Sub
 
     Private Const Copied As String = "R1TIME,R1SN11,R1MSN11,R1RESNum,CUST,ONLL,ONHL,COMP,MODL,BTPN,Quantity,PNWD,PNLN,PNWA,PNLA,DRWD,DRLN,CRDT,CRTM,LDDT,LDTM"
 
@@ -45,6 +57,19 @@ Public Class SnapshotTests
                       "0800|SN1|M1|RES1|Cust|1.5|2.5|Comp|Modl|Btpn|3|10.25|20.5|A|B|30.0|40.0|20240501|1000|20240502|1100",
                       "0900|SN2|M2|RES2|O'Neil|0.0|1.0|C2|M2|B2|4|11.0|21.0|C|D|31.0|41.0|20240503|1200|20240504|1300"}, Rows("MasterTable"))
         Assert.Equal({"1000|SN3|M3|RES3|Cust3|2.0|3.0|C3|M3|B3|5|12.0|22.0|E|F|32.0|42.0|20240505|1400|20240506|1500"}, Rows("RFIDItemBase"))
+        ' The copies are stamped with the time of the copy, and the source rows with its date (LDDT).
+        Assert.Equal({"3"}, QueryColumn("SELECT COUNT(*) FROM MasterTable WHERE TimeStamp >= '" & Date.Today.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "'"))
+        Using conn As New Odbc.OdbcConnection(source), cmd As New Odbc.OdbcCommand("SELECT COUNT(*) FROM MasterTable WHERE LDDT = " & Date.Today.ToString("yyyyMMdd"), conn)
+            conn.Open()
+            Assert.Equal(3, CInt(cmd.ExecuteScalar()))
+        End Using
+    End Sub
+
+    ''' <summary>A source table without a column the copy reads fails the copy, so it is tried again.</summary>
+    <Fact>
+    Public Sub ASourceTableThatCannotBeReadFailsTheCopy()
+        Dim source As String = NewSource("DROP TABLE MasterTable; CREATE TABLE MasterTable (R1TIME NVARCHAR(50), R1SN11 NVARCHAR(50)); INSERT INTO MasterTable VALUES ('0800','SN1');")
+        Assert.False(New DataSnapshotManager(source, EnsureSqlServer(), New List(Of String) From {"MasterTable"}).GetTableSnapshots())
     End Sub
 
     ''' <summary>

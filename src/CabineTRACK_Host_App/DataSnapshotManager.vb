@@ -130,9 +130,11 @@ Public Class DataSnapshotManager
 
       ' One purge at startup; its result is ignored and the next timed purge is still a full
       ' period away.
-      For Each TableName In mTableNames
-         RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName)
-      Next
+      SyncLock mLockObject
+         For Each TableName In mTableNames
+            RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName)
+         Next
+      End SyncLock
 
       Do
 
@@ -161,11 +163,13 @@ Public Class DataSnapshotManager
 
                ' Runs only on passes where no copy is due. The next purge time moves only if some
                ' table succeeds; if all fail it stays in the past and is retried on the next pass.
-               For Each TableName In mTableNames
-                  If RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName) Then
-                     mNextRemoveExpiredHostRecordsTime = System.DateTime.Now.AddSeconds(RemoveExprdRecsFromSqlPeriodSecs)
-                  End If
-               Next
+               SyncLock mLockObject
+                  For Each TableName In mTableNames
+                     If RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName) Then
+                        mNextRemoveExpiredHostRecordsTime = System.DateTime.Now.AddSeconds(RemoveExprdRecsFromSqlPeriodSecs)
+                     End If
+                  Next
+               End SyncLock
 
             Else
 
@@ -204,7 +208,7 @@ Public Class DataSnapshotManager
                   Dim Command As SqlCommand = DstSqlConn.CreateCommand
                   AppendCommandText(Command, _
                                     String.Format("DELETE FROM {0} WHERE TimeStamp < '{1}'", _
-                                                  TableName, ExpirationDate.ToString("MM/dd/yyyy HH:mm:ss")))
+                                                  TableName, ExpirationDate.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
                   Dim rows As Integer = Command.ExecuteNonQuery
 
                   Return True
@@ -313,7 +317,7 @@ Public Class DataSnapshotManager
          Dim SrcReader As IDataReader = SrcCommand.ExecuteReader
 
          Dim rows As New List(Of RFIDP1Row)
-         ' A read error ends reading silently; rows read so far are still inserted.
+         ' A read error is logged and fails the table, before any of its rows is inserted.
          Try
             While SrcReader.Read
                Dim row As New RFIDP1Row
@@ -349,6 +353,8 @@ Public Class DataSnapshotManager
 
             End While
          Catch ex As Exception
+            Logger(ex)
+            Return False
          Finally
             SrcReader.Close()
          End Try
@@ -362,7 +368,8 @@ Public Class DataSnapshotManager
             "PNWD, PNLN, PNWA, PNLA, DRWD, DRLN, CRDT, CRTM, LDDT, LDTM, TimeStamp) " & _
             "VALUES (@R1TIME,@R1SN11,@R1MSN11,@R1RESNum,@CUST,{1},{2},@COMP,@MODL,@BTPN,{3},{4},{5},@PNWA,@PNLA,{6},{7},{8},{9},{10},{11},'{12}')"
 
-         Dim SrcSql As String = ""
+         ' Each copied source row is stamped with the load date and time (LDDT, LDTM).
+         Dim SrcSql As String = "UPDATE {0} SET LDDT = {4}, LDTM = {5} WHERE R1TIME = {1} AND R1SN11 = {2} AND R1MSN11 = {3} AND R1RESNUM = {6}"
          Dim SrcUpdateCommand As IDbCommand = Source.CreateCommand()
          SrcUpdateCommand.Connection = Source
          DstCommand.Connection = Destination
@@ -404,7 +411,7 @@ Public Class DataSnapshotManager
                                                ConvertToNullOrInt(rows(0).R1CRTM), _
                                                ConvertToNullOrInt(rows(0).R1LDDT), _
                                                ConvertToNullOrInt(rows(0).R1LDTM), _
-                                               TS.ToString("MM/dd/yyyy HH:mm:ss")))
+                                               TS.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
 
                Dim R1 As Integer = DstCommand.ExecuteNonQuery()
 
@@ -414,8 +421,8 @@ Public Class DataSnapshotManager
                                                ConvertToQuotedString(rows(0).R1WH), _
                                                ConvertToQuotedString(rows(0).R1RN11), _
                                                ConvertToQuotedString(rows(0).R1MR11), _
-                                               CInt(Val(TS.ToString(""))), _
-                                               CInt(Val(TS.ToString(""))), _
+                                               CInt(Val(TS.ToString("yyyyMMdd"))), _
+                                               CInt(Val(TS.ToString("HHmmss"))), _
                                                ConvertToQuotedString(rows(0).R1RESNum)))
 
                R1 = SrcUpdateCommand.ExecuteNonQuery()
