@@ -8,8 +8,8 @@ Imports CabineTRACK_Host_App
 ''' </summary>
 Friend Module FormDriver
 
-    ''' <summary>Runs answer on the next window that opens (dialog or message box), on the UI thread.</summary>
-    Public Sub OnNextWindow(answer As Action(Of Form))
+    ''' <summary>Runs answer on the next window that opens (dialog or message box), on the UI thread; disposing the timer returned stops waiting.</summary>
+    Public Function OnNextWindow(answer As Action(Of Form)) As Timer
         Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim giveUp As Date = Date.Now.AddSeconds(20)
         Dim t As New Timer With {.Interval = 50}
@@ -20,7 +20,8 @@ Friend Module FormDriver
                                If f IsNot Nothing Then f.BeginInvoke(answer, f)
                            End Sub
         t.Start()
-    End Sub
+        Return t
+    End Function
 
     ''' <summary>The text of a message box (Mono's MessageBoxForm keeps it in msgbox_text).</summary>
     Public Function MessageText(box As Form) As String
@@ -59,6 +60,7 @@ Friend Module FormDriver
     ''' <summary>Closes the windows a test left open and waits for the managers' threads to end.</summary>
     Public Sub CloseAll()
         Settings.ApplicationGroupFile.PromptOnAppExit = False
+        Settings.ApplicationGroupFile.PromptDefaultsToExit = True
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             f.Close()
         Next
@@ -206,7 +208,19 @@ Public Class MainWindowTests
         Dim main As frmMain = OpenMain()
         Assert.True(Pump(Function() main.lsvStations.Items.Count = 1))
         Dim port As Integer = CabineTRACK_Host_App.App.Configuration.ListenPort
+        ' Without the prompt, the setting says whether to exit.
+        Settings.ApplicationGroupFile.PromptDefaultsToExit = False
+        main.mnuFileExit.PerformClick()
+        Assert.False(main.IsDisposed)
+        Settings.ApplicationGroupFile.PromptDefaultsToExit = True
         Settings.ApplicationGroupFile.PromptOnAppExit = True
+
+        ' A Windows shutdown is not asked about.
+        Dim shutdown As New FormClosingEventArgs(CloseReason.WindowsShutDown, False)
+        Dim unanswered As Timer = OnNextWindow(Sub(box) box.DialogResult = DialogResult.No)
+        GetType(frmMain).GetMethod("OnFormClosing", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {shutdown})
+        unanswered.Dispose()
+        Assert.False(shutdown.Cancel)
 
         OnNextWindow(Sub(box) box.DialogResult = DialogResult.No)
         main.mnuFileExit.PerformClick()

@@ -12,7 +12,7 @@ Public Class Settings
 
     Public Class ApplicationGroup
         Public PromptOnAppExit As Boolean = True
-        Public PromptDefaultsToExit As Boolean = False
+        Public PromptDefaultsToExit As Boolean = True
         Public PromptDefaultBtn As MessageBoxButtons = MessageBoxButtons.YesNo
         Public PromptIconType As MessageBoxIcon = MessageBoxIcon.Question
 

@@ -22,9 +22,8 @@ Partial Public Class frmMain
 
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
         ' The base call raises FormClosing first, and whatever its handlers put in e.Cancel is
-        ' overwritten at the end by shouldExit. True keeps the form open. With no prompt that is
-        ' PromptDefaultsToExit as read from settings. With a prompt it is True for every answer
-        ' except Yes.
+        ' overwritten at the end by shouldExit. False keeps the form open. With no prompt that is
+        ' PromptDefaultsToExit as read from settings. With a prompt it is True only for Yes.
         MyBase.OnFormClosing(e)
 
         ' Determine whether we should prompt the user before actually closing the app
@@ -37,28 +36,28 @@ Partial Public Class frmMain
             Case CloseReason.None, CloseReason.FormOwnerClosing, CloseReason.ApplicationExitCall, CloseReason.MdiFormClosing, CloseReason.UserClosing
                 bShowPrompt = Settings.ApplicationGroupFile.PromptOnAppExit
             Case CloseReason.TaskManagerClosing, CloseReason.WindowsShutDown
-                bShowPrompt = Settings.ApplicationGroupFile.PromptOnAppExit
+                bShowPrompt = False
         End Select
 
-        ' Assume we're not going to allow them to exit
+        ' Without a prompt the setting decides whether they may exit
         Dim shouldExit As Boolean = Settings.ApplicationGroupFile.PromptDefaultsToExit
 
-        ' If we are going to prompt them (either because they've changed settings or because
-        ' they cannot prevent the close of this form/application) then prompt them.
+        ' If we are going to prompt them (because the settings ask for it on this kind of close)
+        ' then prompt them.
         If bShowPrompt Then
             ' Set the correct text
             Dim captionText As String = String.Format("Obamacare!", My.Application.Info.Version.ToString())
             Dim messageText As String = "Screw you." & vbNewLine & vbNewLine & "Now I work both yes and no! All votes!"
 
             ' Whatever they answer, set the flag to indicate whether we will allow them to close the app.
-            shouldExit = ((MessageBox.Show(messageText, captionText,
-                                           Settings.ApplicationGroupFile.PromptDefaultBtn,
-                                           Settings.ApplicationGroupFile.PromptIconType) = DialogResult.Yes) = False)
+            shouldExit = (MessageBox.Show(messageText, captionText,
+                                          Settings.ApplicationGroupFile.PromptDefaultBtn,
+                                          Settings.ApplicationGroupFile.PromptIconType) = DialogResult.Yes)
         End If
 
 
         ' Pass on the flag to indicate whether the form should be closed.
-        e.Cancel = shouldExit
+        e.Cancel = Not shouldExit
 
 
     End Sub
