@@ -150,24 +150,25 @@ Public Class MainWindowTests
         Dim tray As Object = PrivateField(main, "_sysTrayManager")
         Dim icon As NotifyIcon = DirectCast(PrivateField(tray, "mSysTray"), NotifyIcon)
         Dim menu As ContextMenuStrip = DirectCast(PrivateField(tray, "mContextMenu"), ContextMenuStrip)
+        Dim hide As ToolStripItem = menu.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Hide")
         main.chkMinimizeToSysTray.Checked = False
         Assert.False(icon.Visible)
         main.chkMinimizeToSysTray.Checked = True
         Assert.True(icon.Visible)
 
         ' Minimising needs a window manager, which Xvfb lacks; the menu's Hide takes the same path.
-        menu.Items(1).PerformClick()
+        hide.PerformClick()
         Assert.False(main.Visible)
         menu.Items("mnuItemShow").PerformClick()
         Assert.True(main.Visible)
 
         ' Turning the setting off brings a hidden window back.
-        menu.Items(1).PerformClick()
+        hide.PerformClick()
         main.chkMinimizeToSysTray.Checked = False
         Assert.True(main.Visible)
         Assert.False(icon.Visible)
 
-        menu.Items(3).PerformClick()
+        menu.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Exit").PerformClick()
         Assert.True(main.IsDisposed)
     End Sub
 

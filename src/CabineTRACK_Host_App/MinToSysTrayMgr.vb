@@ -89,7 +89,7 @@ Public Class MinToSysTrayMgr
 
         ' Enable or disable - either way need to assign this for all ops to function
         ' Note this routine assigns form to be minimized
-        Me.Install(Form, True)
+        Me.Install(Form, Enabled)
 
     End Sub
 
@@ -267,6 +267,7 @@ Public Class MinToSysTrayMgr
         End If
 
         ' Enable functionality if requested
+        mEnabled = EnabledOnInstall
         mSysTray.Visible = EnabledOnInstall
 
         ' Show or Hide form depending on current window state.
