@@ -1449,6 +1449,7 @@ Partial Class frmMain
         '
         'gbTags
         '
+        Me.gbTags.Controls.Add(Me.lvCurrentTags)
         Me.gbTags.Dock = System.Windows.Forms.DockStyle.Fill
         Me.gbTags.Location = New System.Drawing.Point(614, 3)
         Me.gbTags.Name = "gbTags"
@@ -1460,6 +1461,7 @@ Partial Class frmMain
         '
         'gbQueue
         '
+        Me.gbQueue.Controls.Add(Me.lvLastTags)
         Me.gbQueue.Dock = System.Windows.Forms.DockStyle.Fill
         Me.gbQueue.Location = New System.Drawing.Point(3, 229)
         Me.gbQueue.Name = "gbQueue"
@@ -1471,6 +1473,7 @@ Partial Class frmMain
         '
         'gbCurrentBundle
         '
+        Me.gbCurrentBundle.Controls.Add(Me.lvPackList)
         Me.gbCurrentBundle.Dock = System.Windows.Forms.DockStyle.Fill
         Me.gbCurrentBundle.Location = New System.Drawing.Point(614, 229)
         Me.gbCurrentBundle.Name = "gbCurrentBundle"
@@ -1824,7 +1827,7 @@ Partial Class frmMain
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
         Me.TableLayoutPanel1.Controls.Add(Me.gbCurrentBundle, 1, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.gbQueue, 0, 2)
-        Me.TableLayoutPanel1.Controls.Add(Me.gbTags, 1, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.gbTags, 1, 1)
         Me.TableLayoutPanel1.Controls.Add(Me.gbCommands, 1, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.gbActions, 0, 0)
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
