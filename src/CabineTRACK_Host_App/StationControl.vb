@@ -154,9 +154,12 @@ Namespace CabineTRACK_Host_App
             ' their last reported values.
             Dim TheStnStatus As StationStatus = New StationStatus
 
-            TheStnStatus.Copy(mStnStatus)
-            TheStnStatus.IsOnLine = False
-            OnStationStatusUpdate(TheStnStatus)
+            ' Runs on the comm thread; the lock keeps the station thread's update from interleaving.
+            SyncLock mStnStatus
+                TheStnStatus.Copy(mStnStatus)
+                TheStnStatus.IsOnLine = False
+                OnStationStatusUpdate(TheStnStatus)
+            End SyncLock
         End Sub
 
         Protected Sub mStnComm_DataReceived(sender As StationComm, Data As String)
@@ -183,9 +186,11 @@ Namespace CabineTRACK_Host_App
                             Dim TheStnStatus As StationStatus = New StationStatus
                             ' A heartbeat carries no status fields, so the current status is
                             ' copied and only marked online.
-                            TheStnStatus.Copy(mStnStatus)
-                            TheStnStatus.IsOnLine = True
-                            OnStationStatusUpdate(TheStnStatus)
+                            SyncLock mStnStatus
+                                TheStnStatus.Copy(mStnStatus)
+                                TheStnStatus.IsOnLine = True
+                                OnStationStatusUpdate(TheStnStatus)
+                            End SyncLock
                         Case My.Resources.XmlHdrStatusUpdate
                             Dim TheStnStatus As StationStatus = BuildStationStatus(XmlDoc)
                             OnStationStatusUpdate(TheStnStatus)
@@ -222,11 +227,13 @@ Namespace CabineTRACK_Host_App
             If NewStnStatus IsNot Nothing Then
                 ' The event must be built before mStnStatus is overwritten so it compares against
                 ' the previous status. Only real changes are queued.
-                Dim StnStatusEvent As StationStatusEvent = New StationStatusEvent(mStnConfig, mStnStatus, NewStnStatus)
-                mStnStatus.Copy(NewStnStatus)
-                If StnStatusEvent.AnyStateChanges() Then
-                    OnStationStatusChanged(StnStatusEvent)
-                End If
+                SyncLock mStnStatus
+                    Dim StnStatusEvent As StationStatusEvent = New StationStatusEvent(mStnConfig, mStnStatus, NewStnStatus)
+                    mStnStatus.Copy(NewStnStatus)
+                    If StnStatusEvent.AnyStateChanges() Then
+                        OnStationStatusChanged(StnStatusEvent)
+                    End If
+                End SyncLock
             End If
         End Sub
 

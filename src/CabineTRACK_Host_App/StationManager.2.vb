@@ -192,20 +192,23 @@ Public Class StationManager
     Protected Sub NewStationControl(ByVal StnComm As StationComm)
         Try
             Dim IPAdrs As String = StnComm.RemoteIPAddress
-            Dim StnInfo As StationInfo = LookupStationByIPAddress(IPAdrs)
+            ' Both listeners may get here at once: the lookup and the control it gets are one step.
+            SyncLock mStnInfoList
+                Dim StnInfo As StationInfo = LookupStationByIPAddress(IPAdrs)
 
-            If StnInfo IsNot Nothing Then
-                Log.Write(CType(EmbeddedBytes.ReadInt(5812), LogLevel), StringTable.ReadString(16890), StnInfo.StnConfig.Name, IPAdrs)
+                If StnInfo IsNot Nothing Then
+                    Log.Write(CType(EmbeddedBytes.ReadInt(5812), LogLevel), StringTable.ReadString(16890), StnInfo.StnConfig.Name, IPAdrs)
 
-                If StnInfo.StnCtrl IsNot Nothing Then
-                    StnInfo.StnCtrl.Reconnect(StnComm)
+                    If StnInfo.StnCtrl IsNot Nothing Then
+                        StnInfo.StnCtrl.Reconnect(StnComm)
+                    Else
+                        StnInfo.StnCtrl = New StationControl(StnComm, StnInfo.StnConfig, mDataQueue)
+                        StnInfo.StnCtrl.Start()
+                    End If
                 Else
-                    StnInfo.StnCtrl = New StationControl(StnComm, StnInfo.StnConfig, mDataQueue)
-                    StnInfo.StnCtrl.Start()
+                    StnComm.Close()
                 End If
-            Else
-                StnComm.Close()
-            End If
+            End SyncLock
         Catch ex As Exception
             Log.Write(CType(EmbeddedBytes.ReadInt(5828), LogLevel), StringTable.ReadString(16991), ex)
         End Try

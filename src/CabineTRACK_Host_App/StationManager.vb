@@ -245,25 +245,28 @@ Public Class StationManager
     Try
       ' Find the appropriate station info or null.
       Dim IPAdrs As String = StnComm.RemoteIPAddress
-      Dim StnInfo As StationInfo = LookupStationByIPAddress(IPAdrs)
-      If StnInfo IsNot Nothing Then
-        ' Log the event.
-        Logger.LogEvent(7306, "Station connection established.", StnInfo.StnConfig.Name, IPAdrs)
+      ' Both listeners and a list reload may get here at once: the lookup and the control it gets are one step.
+      SyncLock mStnInfoList
+        Dim StnInfo As StationInfo = LookupStationByIPAddress(IPAdrs)
+        If StnInfo IsNot Nothing Then
+          ' Log the event.
+          Logger.LogEvent(7306, "Station connection established.", StnInfo.StnConfig.Name, IPAdrs)
 
-        ' Are we replacing an existing control OR adding a new control?
-        If StnInfo.StnCtrl IsNot Nothing Then
-          ' Replace existing control.
-          StnInfo.StnCtrl.SetStationComm(StnComm)
+          ' Are we replacing an existing control OR adding a new control?
+          If StnInfo.StnCtrl IsNot Nothing Then
+            ' Replace existing control.
+            StnInfo.StnCtrl.SetStationComm(StnComm)
+          Else
+            ' Add new control.
+            StnInfo.StnCtrl = New StationControl(StnComm, StnInfo.StnConfig, mDataQueue)
+            StnInfo.StnCtrl.Start()
+          End If
         Else
-          ' Add new control.
-          StnInfo.StnCtrl = New StationControl(StnComm, StnInfo.StnConfig, mDataQueue)
-          StnInfo.StnCtrl.Start()
+          ' Close this connection.
+          Logger.LogEvent(LogLevel.Warning, "Connection from an unknown station closed.", IPAdrs)
+          StnComm.Shutdown()
         End If
-      Else
-        ' Close this connection.
-        Logger.LogEvent(LogLevel.Warning, "Connection from an unknown station closed.", IPAdrs)
-        StnComm.Shutdown()
-      End If
+      End SyncLock
     Catch ex As Exception
       Logger.LogEvent(LogLevel.Fatal, "Exception while trying create a new Station Control.", ex)
     Finally

@@ -108,11 +108,14 @@ Namespace CabineTRACK_Host_App
                 If (mSocket.Connected()) Then
                     mSocket.Shutdown(SocketShutdown.Both)
                 End If
+                mSocket.Close()
             End If
 
             If (NewSocket IsNot Nothing) Then
                 If (NewSocket.Connected()) Then
                     mSocket = NewSocket
+                    mRemoteEndPoint = TryCast(mSocket.RemoteEndPoint, IPEndPoint)
+                    mName = String.Format("TCPSocket_{0}", CInt(mSocket.Handle))
                 End If
             End If
         End Sub
@@ -222,9 +225,10 @@ Namespace CabineTRACK_Host_App
                 Dim BytesSent As Integer
 
                 BytesSent = mSocket.Send(Buffer, Offset, Size, SocketFlags.None, mSendSocketError)
-            End If
 
-            mTxPingTimer.Reset()
+                ' The worker thread creates the ping timer, and disposes of it once disconnected.
+                If (mTxPingTimer IsNot Nothing) Then mTxPingTimer.Reset()
+            End If
         End Sub
 
         Protected Sub ProcessRxData(RxData() As Byte, Count As Integer)
