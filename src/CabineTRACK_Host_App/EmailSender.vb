@@ -68,8 +68,7 @@ Namespace CabineTRACK_Host_App
                 Dim job As MailJob = TryCast(state, MailJob)
                 If Not (job Is Nothing) Then
                     Try
-                        Dim clnt As SmtpClient = job.CreateSmtpClient()
-                        Using msg As MailMessage = job.CreateMailMessage()
+                        Using clnt As SmtpClient = job.CreateSmtpClient(), msg As MailMessage = job.CreateMailMessage()
                             Try
                                 clnt.Send(msg)
                             Catch ex As Exception

@@ -257,8 +257,7 @@ Public Class frmOptions
         Try
             ' An empty or badly formed from or to address throws when the message is built, before
             ' anything is sent. The general handler reports it.
-            Using message As New MailMessage(from, recpt, subject, bodyText)
-                Dim smtp As New SmtpClient(smtpServer)
+            Using message As New MailMessage(from, recpt, subject, bodyText), smtp As New SmtpClient(smtpServer)
 
                 ' This sends the logon credentials of the Windows user running the host.
                 smtp.Credentials = Net.CredentialCache.DefaultNetworkCredentials
