@@ -40,9 +40,9 @@ Namespace CabineTRACK_Host_App
             Const maxWaittime = 500
 
             'Put .Dispose() calls here...
-            ThreadManager.WaitAll(maxWaittime, New ThreadManager() {_systemManager})
-
-            Logger.Write(Logger.LogLevel.Debug, "frmMain.ThreadManagerStopSignalHandler() - One or more managers did not stop after '{0}' milliseconds.", maxWaittime)
+            If Not ThreadManager.WaitAll(maxWaittime, New ThreadManager() {_systemManager}) Then
+                Logger.Write(Logger.LogLevel.Debug, "frmMain.ThreadManagerStopSignalHandler() - One or more managers did not stop after '{0}' milliseconds.", maxWaittime)
+            End If
 
             ' The database manager is disposed only after the wait. The null-conditional call
             ' covers a manager that was never created.
