@@ -54,7 +54,7 @@ Partial Class frmMain
         Me.mnuHelp.Text = "&Help"
         Me.mnuHelpAbout.Name = "mnuHelpAbout"
         Me.mnuHelpAbout.Text = "&About..."
-        AddHandler Me.mnuFileExit.Click, AddressOf Me.OnAppActivated
+        AddHandler Me.mnuFileExit.Click, AddressOf Me.FileExit_Click
         AddHandler Me.mnuToolsEditStations.Click, AddressOf Me.EditStations_Click
         AddHandler Me.mnuToolsOptions.Click, AddressOf Me.Options_Click
         AddHandler Me.mnuHelpAbout.Click, AddressOf Me.ShowAbout_Click

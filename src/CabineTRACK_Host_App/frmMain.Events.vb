@@ -1,7 +1,5 @@
 Imports RenleTro
 Imports RenleTro.Logger
-Imports RenleTro.Logger.Loggers
-Imports RenleTro.CabineTRACK.CALVENEX
 Imports RenleTro.CabineTRACK.Lordezo
 Imports WestWind.Utilities
 Imports RenleTro.RFID.EPCglobal
@@ -107,17 +105,17 @@ Partial Public Class frmMain
 
     Protected Property MinimizeToSysTray() As Boolean
         Get
-            Return _featureEnabled
+            Return _minimizeToSysTray
         End Get
         Set(value As Boolean)
             ' Same guard as KeepWindowOnTop. Without it, the checkbox sync and
             ' MinimizeToTrayCheckChanged would keep calling each other.
-            If value <> _featureEnabled Then
-                _featureEnabled = value
+            If value <> _minimizeToSysTray Then
+                _minimizeToSysTray = value
 
-                ' The setting is always kept in _featureEnabled. It reaches the tray manager only
+                ' The setting is always kept in _minimizeToSysTray. It reaches the tray manager only
                 ' when one exists at the moment of the change.
-                If _sysTrayManager IsNot Nothing Then _sysTrayManager.Enabled = _featureEnabled
+                If _sysTrayManager IsNot Nothing Then _sysTrayManager.Enabled = _minimizeToSysTray
                 chkMinimizeToSysTray.Checked = Me.MinimizeToSysTray
             End If
         End Set
@@ -128,7 +126,7 @@ Partial Public Class frmMain
 
 #Region " File Menu"
 
-    Private Sub OnAppActivated(sender As Object, e As EventArgs)
+    Private Sub FileExit_Click(sender As Object, e As EventArgs)
         ' Closing the form goes through OnFormClosing, so the exit prompt still applies here.
         Me.Close()
     End Sub
@@ -138,7 +136,7 @@ Partial Public Class frmMain
 #Region " Edit Menu "
     Private Sub EditStations_Click(sender As Object, e As EventArgs)
         Using newFrm As frmEditStations = New frmEditStations()
-            Dim result = newFrm.ShowDialog()
+            newFrm.ShowDialog()
             ' Flags are read after ShowDialog returns and before the Using block disposes the
             ' dialog. The list is re-ordered only when closing saved a new view order.
             If newFrm.StnViewOrderChanged Then
@@ -155,7 +153,7 @@ Partial Public Class frmMain
 
     Private Sub Options_Click(sender As Object, e As EventArgs)
         Using newFrm As frmOptions = New frmOptions()
-            Dim result = newFrm.ShowDialog()
+            newFrm.ShowDialog()
             ' A failed start is tried again once the options dialog closes: while the connection is
             ' down, or when it came back (e.g. through Edit Stations) after a start without it.
             If Not _dbManager.IsConnected OrElse _systemManager Is Nothing Then InitializeApplication()

@@ -1,5 +1,4 @@
 Imports RenleTro
-Imports RenleTro.CabineTRACK.CALVENEX
 Imports RenleTro.CabineTRACK.Lordezo
 Imports RenleTro.RFID.EPCglobal
 Imports App.Singletons
@@ -9,12 +8,12 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Scans every row and compares the queue-name column exactly. Returns Nothing when no row
+    ''' Scans every row and compares the station-name column exactly. Returns Nothing when no row
     ''' matches, so callers must check for it; if names repeat, the first matching row wins.
     ''' </summary>
-    Private Function FindItemByTag(ByVal strQueueName As String) As ListViewItem
+    Private Function FindItemByName(ByVal stationName As String) As ListViewItem
         For Each item As ListViewItem In Me.lsvStations.Items
-            If item.SubItems(CType(CrateQueueColumn.QueueName, Integer)).Text = strQueueName Then
+            If item.SubItems(clnStationName.Index).Text = stationName Then
                 Return item
             End If
         Next
@@ -22,51 +21,42 @@ Partial Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Same linear scan, over the EvacName column. Returns Nothing when absent, and the first match
+    ''' Same linear scan, over the same column. Returns Nothing when absent, and the first match
     ''' wins on duplicates.
     ''' </summary>
-    Private Function FindItemByText(ByVal strEvacName As String) As ListViewItem
+    Private Function FindItemByText(ByVal stationName As String) As ListViewItem
         For Each item As ListViewItem In Me.lsvStations.Items
-            If item.SubItems(CType(CrateQueueColumn.EvacName, Integer)).Text = strEvacName Then
+            If item.SubItems(clnStationName.Index).Text = stationName Then
                 Return item
             End If
         Next
         Return Nothing
     End Function
 
-    Private Sub SetStatusLabel(ByVal cmdLabel As ToolStripStatusLabel, ByVal Status As String, ByVal connectedStatus As Boolean)
+    Private Sub SetStatusLabel(ByVal statusLabel As ToolStripStatusLabel, ByVal Status As String, ByVal connectedStatus As Boolean)
         ' Paired with CheckInvokeComplete at the end; keep every label update between the two
         ' calls.
         Me.CheckInvokeRequired()
 
         If connectedStatus Then
-            cmdLabel.Text = Status & StringTable.ReadString(10849)
-            cmdLabel.ForeColor = Color.Green
-            cmdLabel.BackColor = SystemColors.Control
+            statusLabel.Text = Status & StringTable.ReadString(10849)
+            statusLabel.ForeColor = Color.Green
+            statusLabel.BackColor = SystemColors.Control
             ' Cleared so the failure tooltip from a previous disconnect does not linger after
             ' reconnecting.
-            cmdLabel.ToolTipText = Nothing
-            cmdLabel.IsLink = EmbeddedBytes.ReadInt(3928) <> 0
+            statusLabel.ToolTipText = Nothing
+            statusLabel.IsLink = EmbeddedBytes.ReadInt(3928) <> 0
         Else
-            cmdLabel.Text = Status & StringTable.ReadString(10876)
-            cmdLabel.ForeColor = Color.White
-            cmdLabel.BackColor = Color.Red
-            cmdLabel.ToolTipText = StringTable.ReadString(10905) & Status & StringTable.ReadString(11053)
-            cmdLabel.IsLink = EmbeddedBytes.ReadInt(3932) <> 0
+            statusLabel.Text = Status & StringTable.ReadString(10876)
+            statusLabel.ForeColor = Color.White
+            statusLabel.BackColor = Color.Red
+            statusLabel.ToolTipText = StringTable.ReadString(10905) & Status & StringTable.ReadString(11053)
+            statusLabel.IsLink = EmbeddedBytes.ReadInt(3932) <> 0
         End If
         Me.Invalidate()
         Me.CheckInvokeComplete()
 
     End Sub
-
-    ''' <summary>
-    ''' Columns of the station list that FindItemByTag and FindItemByText compare; both hold the
-    ''' station name, which the saved station order lists.
-    ''' </summary>
-    Private Enum CrateQueueColumn
-        EvacName = 0
-        QueueName = 0
-    End Enum
 
     ''' <summary>
     ''' Label updates must run on the form's thread.

@@ -67,7 +67,7 @@ Namespace CabineTRACK_Host_App
             FillStationItem(i, station)
 
             Me.SuspendLayout()
-            Dim newItem As ListViewItem = Me.lsvStations.Items.Add(i)
+            Me.lsvStations.Items.Add(i)
             ' The whole list is reordered after each add, so a new station lands in its configured
             ' position rather than at the end.
             LoadStationsFromConfig()
@@ -221,7 +221,7 @@ Namespace CabineTRACK_Host_App
 
             For i As Integer = 0 To stationIds.Count - 1
                 Dim stationId As String = stationIds(i)
-                Dim item As ListViewItem = FindItemByTag(stationId)
+                Dim item As ListViewItem = FindItemByName(stationId)
 
                 If item IsNot Nothing Then
                     Me.lsvStations.Items.Remove(item)

@@ -1,6 +1,3 @@
-Imports CabineTRACK_Host_App.ApplicationDataKeys
-Imports CabineTRACK_Host_App.DataTypes
-
 Namespace CabineTRACK_Host_App
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class frmMain
@@ -19,7 +16,7 @@ Partial Public Class frmMain
     ''' until New assigns the MinimizeToSysTray setting; the ReadInt call itself still runs on every
     ''' construction.
     ''' </summary>
-    Private _featureEnabled As Boolean = Global.App.Singletons.EmbeddedBytes.ReadInt(3936) <> 0
+    Private _minimizeToSysTray As Boolean = Global.App.Singletons.EmbeddedBytes.ReadInt(3936) <> 0
     Private _sysTrayManager As MinToSysTrayMgr
     Private _dbManager As DBManager
     Private _stations As List(Of StationConfig)
@@ -35,7 +32,7 @@ Partial Public Class frmMain
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        _featureEnabled = My.Settings.MinimizeToSysTray
+        _minimizeToSysTray = My.Settings.MinimizeToSysTray
     End Sub
 
     'Form overrides dispose to clean up the component list.
