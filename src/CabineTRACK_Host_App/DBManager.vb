@@ -146,10 +146,9 @@ Public Class DBManager
 
         Try
 
-            Dim PackArgs() As String = {
+            Dim PackData() As String = {
                                   DbDate(TagObs.Timestamp, "yyyy-MM-dd HH:mm:ss.fff", True),
                                   DbStrop(TagObs.TagId, 0, True)}
-            Dim PackData() As String = PackArgs
 
             Dim TagGeneric As AWC96 = TryCast(TagObs.Tag, AWC96)
             Dim PackData2(), PackData3(), PackedData2() As String
@@ -253,7 +252,7 @@ Public Class DBManager
     Private Sub LogError(ByVal LogName As String, ByVal Text As String)
         Try
 
-            If Not IO.Directory.Exists(m_DebugLogPath) Then Dim Path As IO.DirectoryInfo = IO.Directory.CreateDirectory(m_DebugLogPath)
+            If Not IO.Directory.Exists(m_DebugLogPath) Then IO.Directory.CreateDirectory(m_DebugLogPath)
             Dim FName As String = IO.Path.Combine(m_DebugLogPath, LogName & "_" & DateTime.Now.ToString("yyyyMMdd") & ".log")
             Using sw As New IO.StreamWriter(FName, True, System.Text.Encoding.Default)
                 sw.WriteLine(Text)

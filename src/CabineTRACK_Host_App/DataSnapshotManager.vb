@@ -109,19 +109,17 @@ Public Class DataSnapshotManager
    ''' WaitAny array.
    ''' </summary>
    Public Sub PerformDataSnapshotNow()
-      Dim OK As Boolean = mForceSnapshotEvent.Set()
+      mForceSnapshotEvent.Set()
    End Sub
 
    Protected Overrides Sub ThreadMain()
 
       Logger(LogLevel.Info, "{0}.ThreadMain: entered", Me.Name)
 
-      ' WaitAny reads this as milliseconds, so each idle pass lasts at most 250 ms before the due
-      ' times are checked again.
-      Const LOOP_SECS As Integer = 250
+      ' Each idle pass lasts at most 250 ms before the due times are checked again.
+      Const LOOP_MS As Integer = 250
       ' Index 0 is the exit signal from the ThreadManager base, index 1 the on-demand request.
       Dim events() As WaitHandle = {Me, mForceSnapshotEvent}
-      Dim result As Integer
       Dim terminated As Boolean = False
 
       ' The first timed copy runs one full period after start, not immediately.
@@ -132,7 +130,7 @@ Public Class DataSnapshotManager
       ' period away.
       SyncLock mLockObject
          For Each TableName In mTableNames
-            RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName)
+            RemoveExpiredRecords(DateTime.Now.AddDays(-App.Configuration.DaysPriorToKeepHistoricalRecords), TableName)
          Next
       End SyncLock
 
@@ -165,7 +163,7 @@ Public Class DataSnapshotManager
                ' table succeeds; if all fail it stays in the past and is retried on the next pass.
                SyncLock mLockObject
                   For Each TableName In mTableNames
-                     If RemoveExpiredRecords(DateTime.Now.AddDays(-CInt(App.Configuration.DaysPriorToKeepHistoricalRecords)), TableName) Then
+                     If RemoveExpiredRecords(DateTime.Now.AddDays(-App.Configuration.DaysPriorToKeepHistoricalRecords), TableName) Then
                         mNextRemoveExpiredHostRecordsTime = System.DateTime.Now.AddSeconds(RemoveExprdRecsFromSqlPeriodSecs)
                      End If
                   Next
@@ -173,7 +171,7 @@ Public Class DataSnapshotManager
 
             Else
 
-               result = WaitHandle.WaitAny(events, LOOP_SECS, True)
+               WaitHandle.WaitAny(events, LOOP_MS, True)
 
             End If
 
@@ -206,10 +204,10 @@ Public Class DataSnapshotManager
 
                   DstSqlConn.Open()
                   Dim Command As SqlCommand = DstSqlConn.CreateCommand
-                  AppendCommandText(Command, _
-                                    String.Format("DELETE FROM {0} WHERE TimeStamp < '{1}'", _
-                                                  TableName, ExpirationDate.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
-                  Dim rows As Integer = Command.ExecuteNonQuery
+                  SetCommandText(Command, _
+                                 String.Format("DELETE FROM {0} WHERE TimeStamp < '{1}'", _
+                                               TableName, ExpirationDate.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
+                  Command.ExecuteNonQuery()
 
                   Return True
 
@@ -310,7 +308,7 @@ Public Class DataSnapshotManager
          If Destination.State = ConnectionState.Closed Then Destination.Open()
 
          Dim SrcCommand As IDbCommand = Source.CreateCommand
-         AppendCommandText(SrcCommand, SourceSql)
+         SetCommandText(SrcCommand, SourceSql)
 
          ' All rows are buffered and the reader is closed before any per-row command runs on the
          ' same Source connection.
@@ -397,35 +395,35 @@ Public Class DataSnapshotManager
                AddStringParameter(DstCommand, "@PNWA", rows(0).R1PNWA)
                AddStringParameter(DstCommand, "@PNLA", rows(0).R1PNLA)
 
-               AppendCommandText(DstCommand, _
-                                 String.Format(DstSql, _
-                                               DstTableName, _
-                                               ConvertToNullOrDouble(rows(0).R1ONLL), _
-                                               ConvertToNullOrDouble(rows(0).R1ONHL), _
-                                               ConvertToNullOrInt(rows(0).R1QTY), _
-                                               ConvertToNullOrDouble(rows(0).R1PNWD), _
-                                               ConvertToNullOrDouble(rows(0).R1PNLN), _
-                                               ConvertToNullOrDouble(rows(0).R1DRWD), _
-                                               ConvertToNullOrDouble(rows(0).R1DRLN), _
-                                               ConvertToNullOrInt(rows(0).R1CRDT), _
-                                               ConvertToNullOrInt(rows(0).R1CRTM), _
-                                               ConvertToNullOrInt(rows(0).R1LDDT), _
-                                               ConvertToNullOrInt(rows(0).R1LDTM), _
-                                               TS.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
+               SetCommandText(DstCommand, _
+                              String.Format(DstSql, _
+                                            DstTableName, _
+                                            ConvertToNullOrDouble(rows(0).R1ONLL), _
+                                            ConvertToNullOrDouble(rows(0).R1ONHL), _
+                                            ConvertToNullOrInt(rows(0).R1QTY), _
+                                            ConvertToNullOrDouble(rows(0).R1PNWD), _
+                                            ConvertToNullOrDouble(rows(0).R1PNLN), _
+                                            ConvertToNullOrDouble(rows(0).R1DRWD), _
+                                            ConvertToNullOrDouble(rows(0).R1DRLN), _
+                                            ConvertToNullOrInt(rows(0).R1CRDT), _
+                                            ConvertToNullOrInt(rows(0).R1CRTM), _
+                                            ConvertToNullOrInt(rows(0).R1LDDT), _
+                                            ConvertToNullOrInt(rows(0).R1LDTM), _
+                                            TS.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)))
 
-               Dim R1 As Integer = DstCommand.ExecuteNonQuery()
+               DstCommand.ExecuteNonQuery()
 
-               AppendCommandText(SrcUpdateCommand, _
-                                 String.Format(SrcSql, _
-                                               DstTableName, _
-                                               ConvertToQuotedString(rows(0).R1WH), _
-                                               ConvertToQuotedString(rows(0).R1RN11), _
-                                               ConvertToQuotedString(rows(0).R1MR11), _
-                                               CInt(Val(TS.ToString("yyyyMMdd"))), _
-                                               CInt(Val(TS.ToString("HHmmss"))), _
-                                               ConvertToQuotedString(rows(0).R1RESNum)))
+               SetCommandText(SrcUpdateCommand, _
+                              String.Format(SrcSql, _
+                                            DstTableName, _
+                                            ConvertToQuotedString(rows(0).R1WH), _
+                                            ConvertToQuotedString(rows(0).R1RN11), _
+                                            ConvertToQuotedString(rows(0).R1MR11), _
+                                            CInt(Val(TS.ToString("yyyyMMdd"))), _
+                                            CInt(Val(TS.ToString("HHmmss"))), _
+                                            ConvertToQuotedString(rows(0).R1RESNum)))
 
-               R1 = SrcUpdateCommand.ExecuteNonQuery()
+               SrcUpdateCommand.ExecuteNonQuery()
 
             Catch ex As Exception
 
@@ -466,7 +464,7 @@ Public Class DataSnapshotManager
    ''' Sets the statement the command runs; the commands are reused row after row, so each call
    ''' replaces the previous statement.
    ''' </summary>
-   Private Shared Sub AppendCommandText(ByVal Command As IDbCommand, ByVal CommandText As String)
+   Private Shared Sub SetCommandText(ByVal Command As IDbCommand, ByVal CommandText As String)
       Command.CommandText = CommandText
    End Sub
 

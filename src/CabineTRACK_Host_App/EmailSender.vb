@@ -55,7 +55,7 @@ Namespace CabineTRACK_Host_App
                                                      My.Settings.Email_Subject,
                                                      Body)
 
-                Dim b As Boolean = ThreadPool.QueueUserWorkItem(AddressOf mailer_proc, mailJob)
+                ThreadPool.QueueUserWorkItem(AddressOf mailer_proc, mailJob)
                 Return True
             Catch ex As Exception
                 Logger.LogMessage(LogLevel.Error, "Failed to send email", ex)

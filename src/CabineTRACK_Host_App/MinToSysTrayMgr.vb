@@ -59,15 +59,15 @@ Public Class MinToSysTrayMgr
         ' Bold marks Show as the default action, the same one a double-click on the icon performs.
         Dim mnuItemShow As New ToolStripMenuItem(My.Resources.strShowHostApp, Nothing, New EventHandler(AddressOf mSysTrayShowHostApp_Click), "mnuItemShow")
         mnuItemShow.Font = New Font(mnuItemShow.Font, System.Drawing.FontStyle.Bold)
-        Dim k As Integer = mContextMenu.Items.Add(mnuItemShow)
+        mContextMenu.Items.Add(mnuItemShow)
 
         mContextMenu.Items.Add(My.Resources.strHideHostApp, Nothing, AddressOf mSysTrayHide_Click)
 
         ' Separator
-        k = mContextMenu.Items.Add(New ToolStripSeparator)
+        mContextMenu.Items.Add(New ToolStripSeparator)
 
         ' Exit
-        Dim mnuExit As ToolStripItem = mContextMenu.Items.Add(My.Resources.strExit, Nothing, AddressOf mSysTrayExit_Click)
+        mContextMenu.Items.Add(My.Resources.strExit, Nothing, AddressOf mSysTrayExit_Click)
 
         ' Setup System Tray Icon
         mSysTray = New NotifyIcon
@@ -170,7 +170,7 @@ Public Class MinToSysTrayMgr
     ''' <summary>
     ''' Custom title for the systray balloon.
     ''' </summary>
-    Public Property BallonTipTitle() As String
+    Public Property BalloonTipTitle() As String
         Get
             Return mSysTray.BalloonTipTitle
         End Get

@@ -79,8 +79,7 @@ Namespace CabineTRACK_Host_App
         ' Format the IP Address to ensure it is valid.
         Protected Shared Function FormatIPAddress(IPAddress As String) As String
             Try
-                Dim IPAddr As String = Net.IPAddress.Parse(IPAddress).ToString()
-                Return IPAddr
+                Return Net.IPAddress.Parse(IPAddress).ToString()
             Catch ex As Exception
                 Return Nothing
             End Try

@@ -44,7 +44,7 @@ Public Class StationManager
   ''' is created in InitManager, so this must not be called before the thread has run that.
   ''' </summary>
   Public Sub UpdateStationList()
-    Dim Result As Boolean = mUpdateStationList.Set()
+    mUpdateStationList.Set()
   End Sub
 
   Public ReadOnly Overrides Property Name As String
@@ -73,7 +73,7 @@ Public Class StationManager
         OnDataPacketReceived(mDataQueue.Dequeue())
       ElseIf mUpdateStationList.WaitOne(0) Then
         ' Process data...
-        Dim ManResetEvtSetResult As Boolean = mUpdateStationList.Reset()
+        mUpdateStationList.Reset()
         ' The event is reset before the reload, not after. A request arriving during
         ' ResetAllStations sets it again and causes one more pass instead of being lost.
         ResetAllStations()
@@ -114,7 +114,7 @@ Public Class StationManager
     ' Listeners start only after the station list is loaded, so the first connection's lookup
     ' already sees the configured stations.
     mNAAPListener.Start()
-    Dim IAsyncResObj As IAsyncResult = mNAAPListener.BeginAcceptSession(AddressOf mNAAPListener_AsyncCallback, mNAAPListener)
+    mNAAPListener.BeginAcceptSession(AddressOf mNAAPListener_AsyncCallback, mNAAPListener)
 
     ' Create our TcpListener and start accepting connections.
     mTcpListener = New TcpListener(IPAddress.Any, App.Configuration.ListenPort + 1)
@@ -186,7 +186,7 @@ Public Class StationManager
 
       ' Reset our listener to receive more connections.
       Try
-        Dim IAsyncResult As IAsyncResult = TcpListenerObj.BeginAcceptSocket(AddressOf mTcpListener_AsyncCallback, mTcpListener)
+        TcpListenerObj.BeginAcceptSocket(AddressOf mTcpListener_AsyncCallback, mTcpListener)
       Catch ex As Exception
         Logger.LogEvent(LogLevel.Debug, "Exception while trying to accept a tcp socket.", ex)
       Finally
@@ -226,7 +226,7 @@ Public Class StationManager
 
       ' Reset our listener to receive more connections.
       Try
-        Dim IAsyncResult As IAsyncResult = ListenerObj.BeginAcceptSession(AddressOf mNAAPListener_AsyncCallback, ListenerObj)
+        ListenerObj.BeginAcceptSession(AddressOf mNAAPListener_AsyncCallback, ListenerObj)
       Catch ex As Exception
         Logger.LogEvent(LogLevel.Debug, "Exception while trying to accept a NAAP session.", ex)
       Finally
@@ -358,7 +358,7 @@ Public Class StationManager
             StnInfo.StnCtrl.Shutdown()
             StnInfo.StnCtrl = Nothing
           End If
-          Dim RemoveResult As Boolean = mStnInfoList.Remove(StnInfo)
+          mStnInfoList.Remove(StnInfo)
           RaiseEvent StationRemoved(StnInfo)
         Next
 
@@ -402,7 +402,7 @@ Public Class StationManager
             Logger.LogEvent(LogLevel.Debug, "Station shutdown.", StnInfo.StnCtrl.Name)
 
             ' Shutdown the connection.
-            Dim ShutDownResult As Boolean = StnInfo.StnCtrl.Shutdown(60000)
+            StnInfo.StnCtrl.Shutdown(60000)
           End If
         Next
       End SyncLock
@@ -434,8 +434,7 @@ Public Class StationManager
       ' The incoming address is normalised by a parse and format round trip. Stored IPAddress
       ' values are compared as plain strings without that step, so they only match when kept in
       ' the same form.
-      Dim TmpIPAdrs As String = IPAddress.Parse(IPAdrs).ToString()
-      IPAdrs = TmpIPAdrs
+      IPAdrs = IPAddress.Parse(IPAdrs).ToString()
     Catch ex As Exception
       ' Eat the exception. If the conversion didn't work... 1) it may not be a valid IP address or 2) the IP address may be empty.
       Logger.LogEvent(LogLevel.Debug, "Exception while trying to convert IP addresses. Tring anyway.", ex)
@@ -621,7 +620,7 @@ Public Class StationManager
       End If
 
       ' Do we have to log the observation?
-      Dim LogObservation As Boolean = mDBMgr.InsertTagObservation(TagObs)
+      mDBMgr.InsertTagObservation(TagObs)
     Catch ex As Exception
       Logger.LogEvent(LogLevel.Fatal, "Exception while logging a tag observation.", ex)
     Finally
@@ -643,11 +642,11 @@ Public Class StationManager
 
       ' Check to see if the database is disabled/enabled...
       If mDBMgr2 IsNot Nothing Then
-        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable2, DBLastConnectTime2)
+        VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable2, DBLastConnectTime2)
       End If
 
       ' Take care of our observation.
-      Dim LogObservation As Boolean = mDBMgr2.InsertTagObservation(RFIDExpRec)
+      mDBMgr2.InsertTagObservation(RFIDExpRec)
     Catch ex As Exception
       Logger.LogEvent(LogLevel.Fatal, "Exception while logging an RFID export record.", ex)
     Finally
@@ -676,13 +675,13 @@ Public Class StationManager
 
       ' Check to see if the database is disabled/enabled...
       If mDBMgr2 IsNot Nothing Then
-        Dim ConnectResult As Boolean = VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable, DBLastConnectTime)
+        VerifyDatabaseConnection("DB2", mDBMgr2, My.Settings.RFIDExportSqlConnectionString, DBAvailable, DBLastConnectTime)
       End If
 
       ' Do we have to log the observation?
       If mDBMgr2.UpdateRunVerification(RunVer) = False Then
         ' We didn't execute an update. Therefore, we need to perform an insert.
-        Dim LogObservation As Boolean = mDBMgr2.InsertRunVerification(RunVer)
+        mDBMgr2.InsertRunVerification(RunVer)
       End If
     Catch ex As Exception
       Logger.LogEvent(LogLevel.Fatal, "Exception while logging a run verification.", ex)
@@ -909,7 +908,7 @@ Public Class StationManager
       Body.AppendLine()
       Body.AppendLine(DateTime.Now.ToString)
 
-      Dim Sent As Boolean = EmailSender.SendNotification(Body.ToString)
+      EmailSender.SendNotification(Body.ToString)
     End If
   End Sub
 

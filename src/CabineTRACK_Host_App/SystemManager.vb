@@ -52,7 +52,7 @@ Namespace CabineTRACK_Host_App
             WaitArray(0) = ShutdownEvent
 
             While Not ShutdownEvent.WaitOne(0, True)
-                Dim p As Integer = WaitHandle.WaitAny(WaitArray)
+                WaitHandle.WaitAny(WaitArray)
             End While
 
             ShutdownManager()
@@ -84,8 +84,8 @@ Namespace CabineTRACK_Host_App
 
             _stationManager.Shutdown()
             _dataSnapshotManager.Shutdown()
-            ' thresult is not checked, so shutdown goes on whether or not the join succeeds.
-            Dim thresult As Boolean = _stationManager.JoinThread(200)
+            ' The join's result is not checked, so shutdown goes on whether or not it succeeds.
+            _stationManager.JoinThread(200)
 
         End Sub
 

@@ -196,7 +196,7 @@ Namespace CabineTRACK_Host_App
                     If (ShutdownEvent.WaitOne(0, False)) Then
                         ExitLoop = True
                     Else
-                        Dim SignaledIndex As Integer = WaitHandle.WaitAny(WaitHandles, WAKEUP_INTERVAL_MS, False)
+                        WaitHandle.WaitAny(WaitHandles, WAKEUP_INTERVAL_MS, False)
                     End If
                 Catch ex As Exception
                     L.Log(LogLevel.Error, "Exception in XmlConnection.ThreadMain(): {0}", ex)
@@ -222,9 +222,7 @@ Namespace CabineTRACK_Host_App
 
         Protected Sub Send(Buffer() As Byte, Offset As Integer, Size As Integer)
             If (Me.IsConnected()) Then
-                Dim BytesSent As Integer
-
-                BytesSent = mSocket.Send(Buffer, Offset, Size, SocketFlags.None, mSendSocketError)
+                mSocket.Send(Buffer, Offset, Size, SocketFlags.None, mSendSocketError)
 
                 ' The worker thread creates the ping timer, and disposes of it once disconnected.
                 If (mTxPingTimer IsNot Nothing) Then mTxPingTimer.Reset()

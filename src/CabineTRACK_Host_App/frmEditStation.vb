@@ -1,4 +1,3 @@
-Imports RenleTro.NAAP.Config
 Imports FormValidator = RenleTro.Windows.Forms.FormValidator
 
 Namespace CabineTRACK_Host_App
@@ -10,7 +9,7 @@ Public Class frmEditStation
 
     Private ReadOnly _currentStations As List(Of StationConfig)
     Private _Validator As FormValidator
-    Private _SAvalidator As FormValidator
+    Private _AliasValidator As FormValidator
 
     '---------------------------------------------------------------------------------------------------------------
     Public Sub New(StnConfig As StationConfig, StnList As List(Of StationConfig))
@@ -64,7 +63,7 @@ Public Class frmEditStation
 
     End Sub
 
-    Private Sub SetValidateColour(control As Control, isValid As Boolean)
+    Private Sub OnControlValidated(control As Control, isValid As Boolean)
 
         ' OK enablement follows the result of the most recently validated control.
         btnOK.Enabled = isValid
@@ -76,7 +75,7 @@ Public Class frmEditStation
 
         _Validator = New FormValidator()
 
-        AddHandler _Validator.ControlValidated, AddressOf SetValidateColour
+        AddHandler _Validator.ControlValidated, AddressOf OnControlValidated
 
         ' The name is editable only when adding; ValidateInputs relies on this Enabled state to
         ' decide whether to check for duplicate names.
@@ -122,9 +121,9 @@ Public Class frmEditStation
         pnlAliasName.Enabled = True
 
         'Station Alias validation.
-        _SAvalidator = New FormValidator()
+        _AliasValidator = New FormValidator()
 
-        _SAvalidator.AddValidator(txtStationAliasName, st.StationAlias, "^[a-zA-Z0-9\-_ ]+$", True)
+        _AliasValidator.AddValidator(txtStationAliasName, st.StationAlias, "^[a-zA-Z0-9\-_ ]+$", True)
 
     End Sub
 
@@ -132,7 +131,7 @@ Public Class frmEditStation
     Private Function ValidateInputs() As Boolean
 
         ' The trimmed name is compared with the stored names exactly as they are.
-        Dim stn = DirectCast(txtName.Text, String).Trim()
+        Dim stn = txtName.Text.Trim()
 
         If txtName.Enabled Then
 
@@ -141,12 +140,11 @@ Public Class frmEditStation
             For Each existingStation In _currentStations
                 If stn <> existingStation.Name Then Continue For
 
-                Dim confirm As DialogResult =
-                            MessageBox.Show(
-                                String.Format("A station named '{0}' already exists." & vbNewLine & vbNewLine & "Please select a new name.", stn),
-                                "Verify change station",
-                                MessageBoxButtons.OK,
-                                MessageBoxIcon.Exclamation)
+                MessageBox.Show(
+                    String.Format("A station named '{0}' already exists." & vbNewLine & vbNewLine & "Please select a new name.", stn),
+                    "Verify change station",
+                    MessageBoxButtons.OK,
+                    MessageBoxIcon.Exclamation)
 
                 Return False
             Next
@@ -154,7 +152,7 @@ Public Class frmEditStation
         End If
 
         ' An empty address skips the duplicate-address check.
-        Dim address = DirectCast(txtIPAddress.Text, String).Trim()
+        Dim address = txtIPAddress.Text.Trim()
 
         'Check if station IP address already exists.
 
@@ -168,12 +166,11 @@ Public Class frmEditStation
 
                 If address <> existingStation.IPAddress Then Continue For
 
-                Dim confirm As DialogResult =
-                            MessageBox.Show(
-                                String.Format("IP Address '{0}' already exists in Station '{1}'" & vbNewLine & vbNewLine & "Please select a new address.", address, existingStation.Name),
-                                "Verify change station",
-                                MessageBoxButtons.OK,
-                                MessageBoxIcon.Exclamation)
+                MessageBox.Show(
+                    String.Format("IP Address '{0}' already exists in Station '{1}'" & vbNewLine & vbNewLine & "Please select a new address.", address, existingStation.Name),
+                    "Verify change station",
+                    MessageBoxButtons.OK,
+                    MessageBoxIcon.Exclamation)
 
                 Return False
 
@@ -182,11 +179,11 @@ Public Class frmEditStation
 
         If cbEnableStationAlias.Checked Then
 
-            ' _SAvalidator is set whenever the box is checked, either here in setup or in
+            ' _AliasValidator is set whenever the box is checked, either here in setup or in
             ' CheckedChanged.
-            If Not _SAvalidator.ValidateAll() Then
+            If Not _AliasValidator.ValidateAll() Then
 
-                Dim confirm As DialogResult = MessageBox.Show("Alias name is empty.", "Verify change station", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("Alias name is empty.", "Verify change station", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 txtStationAliasName.Focus()
 
@@ -207,15 +204,15 @@ Public Class frmEditStation
             _StnConfig =
                 New StationConfig() With
                         {
-                            .Name = DirectCast(txtName.Text, String).Trim(),
-                            .Description = DirectCast(txtDescription.Text, String).Trim()
+                            .Name = txtName.Text.Trim(),
+                            .Description = txtDescription.Text.Trim()
                         }
 
-            _StnConfig.IPAddress = DirectCast(txtIPAddress.Text, String).Trim()
+            _StnConfig.IPAddress = txtIPAddress.Text.Trim()
 
             ' When unchecked, StationAlias is left as the new object's default.
             If cbEnableStationAlias.Checked Then
-                _StnConfig.StationAlias = DirectCast(txtStationAliasName.Text, String).Trim()
+                _StnConfig.StationAlias = txtStationAliasName.Text.Trim()
             End If
 
         End If
@@ -229,11 +226,11 @@ Public Class frmEditStation
 
         If cbEnableStationAlias.Checked Then
 
-            If _SAvalidator Is Nothing Then
+            If _AliasValidator Is Nothing Then
 
-                _SAvalidator = New FormValidator()
-                _SAvalidator.AddValidator(txtStationAliasName, txtStationAliasName.Text, "^[a-zA-Z0-9\-_ ]+$", True)
-                AddHandler _SAvalidator.ControlValidated, AddressOf SetValidateColour
+                _AliasValidator = New FormValidator()
+                _AliasValidator.AddValidator(txtStationAliasName, txtStationAliasName.Text, "^[a-zA-Z0-9\-_ ]+$", True)
+                AddHandler _AliasValidator.ControlValidated, AddressOf OnControlValidated
             End If
 
             Return
@@ -241,11 +238,11 @@ Public Class frmEditStation
 
         ' Unchecking drops the alias validator, so a later check builds a fresh one from the
         ' current text.
-        If _SAvalidator IsNot Nothing Then
+        If _AliasValidator IsNot Nothing Then
 
-            RemoveHandler _SAvalidator.ControlValidated, AddressOf SetValidateColour
+            RemoveHandler _AliasValidator.ControlValidated, AddressOf OnControlValidated
 
-            _SAvalidator = Nothing
+            _AliasValidator = Nothing
         End If
 
     End Sub

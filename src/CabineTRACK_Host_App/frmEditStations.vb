@@ -49,7 +49,7 @@ Public Class frmEditStations
         MyBase.OnFormClosed(e)
 
         'Persist the current view order of the stations.
-        Dim blnSuccess As Boolean = SaveStationViewOrder()
+        SaveStationViewOrder()
 
     End Sub
 
@@ -78,26 +78,26 @@ Public Class frmEditStations
         Select Case e.KeyCode
 
             Case Keys.Enter
-                Dim blnSuccess = EditStation()
+                EditStation()
                 e.Handled = True
 
             Case Keys.Delete
-                Dim blnSuccess = DeleteStation()
+                DeleteStation()
 
             Case Keys.Insert
-                Dim blnSuccess = AddStation()
+                AddStation()
 
             Case Keys.Up
                 ' Without Ctrl, Up and Down fall through to normal ListView navigation. With Ctrl,
                 ' Handled stops the ListView from also moving the focus.
                 If (e.Modifiers And Keys.Control) <> Keys.None Then
-                    Dim blnSuccess = MoveStationUp()
+                    MoveStationUp()
                     e.Handled = True
                 End If
 
             Case Keys.Down
                 If (e.Modifiers And Keys.Control) <> Keys.None Then
-                    Dim blnSuccess = MoveStationDown()
+                    MoveStationDown()
                     e.Handled = True
                 End If
 
@@ -106,23 +106,23 @@ Public Class frmEditStations
     End Sub
 
     Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEdit.Click
-        Dim blnSuccess As Boolean = EditStation()
+        EditStation()
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
-        Dim blnSuccess As Boolean = AddStation()
+        AddStation()
     End Sub
 
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
-        Dim blnSuccess As Boolean = DeleteStation()
+        DeleteStation()
     End Sub
 
     Private Sub btnMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveUp.Click
-        Dim blnSuccess As Boolean = MoveStationUp()
+        MoveStationUp()
     End Sub
 
     Private Sub btnMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveDown.Click
-        Dim blnSuccess As Boolean = MoveStationDown()
+        MoveStationDown()
     End Sub
 
     Private Sub mnuStationGrid_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles mnuStationGrid.Opening
@@ -161,11 +161,11 @@ Public Class frmEditStations
     End Sub
 
     Private Sub cmiMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiMoveUp.Click
-        Dim blnSuccess As Boolean = MoveStationUp()
+        MoveStationUp()
     End Sub
 
     Private Sub cmiMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmiMoveDown.Click
-        Dim blnSuccess As Boolean = MoveStationDown()
+        MoveStationDown()
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
@@ -268,7 +268,7 @@ Public Class frmEditStations
         lviSelected = lvwStations.SelectedItems(0)
         ' The station is looked up again by the name in the first column, so the edit dialog gets
         ' the record as the database currently returns it.
-        strStationName = CStr(lviSelected.SubItems(0).Text)
+        strStationName = lviSelected.SubItems(0).Text
         objStation = GetStationByName(strStationName)
 
         ' This happens when no configured station has that name.
@@ -422,7 +422,7 @@ Public Class frmEditStations
 
         If intViewOrder <= 0 Then Return False
 
-        Dim blnSuccess As Boolean = SwapListItems(intViewOrder, intViewOrder - 1)
+        SwapListItems(intViewOrder, intViewOrder - 1)
         DisplayControls()
         Return True
 
@@ -437,7 +437,7 @@ Public Class frmEditStations
 
         If intViewOrder >= lvwStations.Items.Count - 1 Then Return False
 
-        Dim blnSuccess As Boolean = SwapListItems(intViewOrder, intViewOrder + 1)
+        SwapListItems(intViewOrder, intViewOrder + 1)
         DisplayControls()
         Return True
 

@@ -353,9 +353,3 @@ Namespace RenleTro.NAAP.CabineTRACK
         End Sub
     End Module
 End Namespace
-
-Namespace RenleTro.NAAP.Config
-    ' Imported by the program; none of its members are called, so it only needs to exist.
-    Friend Module ConfigNamespace
-    End Module
-End Namespace
