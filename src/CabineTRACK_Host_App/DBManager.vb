@@ -91,16 +91,16 @@ Public Class DBManager
 
 #Region "Stations"
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function UpdateStationConfig(ByVal StnInfo As StationConfig) As Boolean
+    Public Function UpdateStationConfig(ByVal StnConfig As StationConfig) As Boolean
 
         If Not DataBaseOpen() Then Return False
 
         Try
             Dim Cmd As String = String.Format("UPDATE Stations SET Name='{0}',Description='{1}',Location='{2}',StationAlias='{3}' WHERE Name='{0}';",
-                                              DbText(StnInfo.Name, 0),
-                                              DbText(StnInfo.Description, 0),
-                                              DbText(StnInfo.IPAddress, 0),
-                                              DbText(StnInfo.StationAlias, 0))
+                                              DbText(StnConfig.Name, 0),
+                                              DbText(StnConfig.Description, 0),
+                                              DbText(StnConfig.IPAddress, 0),
+                                              DbText(StnConfig.StationAlias, 0))
 
             Return ExecNonQuery(Me, Cmd) = 1
 
@@ -111,11 +111,11 @@ Public Class DBManager
         Return False
     End Function
     <MethodImpl(MethodImplOptions.Synchronized)>
-    Public Function AddStationConfig(ByVal StnInfo As StationConfig, ByVal SeqNum As Integer) As Boolean
+    Public Function AddStationConfig(ByVal StnConfig As StationConfig, ByVal SeqNum As Integer) As Boolean
 
         If Not DataBaseOpen() Then Return False
 
-        If Not InsertStation(StnInfo) Then Return False
+        If Not InsertStation(StnConfig) Then Return False
 
         Return True
     End Function
@@ -146,14 +146,14 @@ Public Class DBManager
 
         Try
 
-            Dim PackData() As String = {
+            Dim ObservationValues() As String = {
                                   DbDate(TagObs.Timestamp, "yyyy-MM-dd HH:mm:ss.fff", True),
                                   DbStrop(TagObs.TagId, 0, True)}
 
             Dim TagGeneric As AWC96 = TryCast(TagObs.Tag, AWC96)
-            Dim PackData2(), PackData3(), PackedData2() As String
+            Dim TagValues(), ReaderValues(), AllValues() As String
             If TagGeneric IsNot Nothing Then
-                PackData2 = New String() {
+                TagValues = New String() {
                               CStr(TagGeneric.PC),
                               CStr(TagGeneric.CRC),
                               DbStrop(TagGeneric.EPC, 0, True),
@@ -167,29 +167,29 @@ Public Class DBManager
                               CStr(TagGeneric.EPCPadding)
                                  }
             Else
-                ReDim PackData2(10)
-                For ix = 0 To PackData2.Length - 1
-                    PackData2(ix) = "NULL"
+                ReDim TagValues(10)
+                For ix = 0 To TagValues.Length - 1
+                    TagValues(ix) = "NULL"
                 Next
             End If
-            PackData3 = {
+            ReaderValues = {
                           DbStrop(TagObs.StationName, 0, True),
                           CStr(TagObs.ReaderId),
                           CStr(TagObs.Antenna),
                           DbDate(TagObs.LocalTimestamp, True)
                         }
-            Dim PackData4() As String = {
+            Dim RunValues() As String = {
                           DbStrop(TagObs.RunNumber, 0, True),
                           DbStrop(TagObs.Warehouse, 0, True)
                         }
 
-            PackedData2 = New String(-1) {}
-            ArrayEx.Append(PackData, PackedData2)
-            ArrayEx.Append(PackData2, PackedData2)
-            ArrayEx.Append(PackData3, PackedData2)
-            ArrayEx.Append(PackData4, PackedData2)
+            AllValues = New String(-1) {}
+            ArrayEx.Append(ObservationValues, AllValues)
+            ArrayEx.Append(TagValues, AllValues)
+            ArrayEx.Append(ReaderValues, AllValues)
+            ArrayEx.Append(RunValues, AllValues)
             Cmd = String.Format("INSERT INTO [TagHistory] VALUES({0})",
-                                         String.Join(",", PackedData2))
+                                         String.Join(",", AllValues))
 
             If DataBaseOpen() Then
                 ret = ExecNonQuery(Me, Cmd) = 1
@@ -211,13 +211,13 @@ Public Class DBManager
 #End Region
 
 #Region "Database Helpers"
-    Private Function InsertStation(ByVal StnInfo As StationConfig) As Boolean
+    Private Function InsertStation(ByVal StnConfig As StationConfig) As Boolean
         Try
             Dim Cmd As String = String.Format("INSERT INTO Stations(Name,Description,Location,StationAlias) VALUES('{0}','{1}','{2}','{3}');",
-                                              DbText(StnInfo.Name, 0),
-                                              DbText(StnInfo.Description, 0),
-                                              DbText(StnInfo.IPAddress, 0),
-                                              DbText(StnInfo.StationAlias, 0))
+                                              DbText(StnConfig.Name, 0),
+                                              DbText(StnConfig.Description, 0),
+                                              DbText(StnConfig.IPAddress, 0),
+                                              DbText(StnConfig.StationAlias, 0))
 
             Return ExecNonQuery(Me, Cmd) = 1
 

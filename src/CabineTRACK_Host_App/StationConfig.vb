@@ -28,13 +28,13 @@ Namespace CabineTRACK_Host_App
             MyClass.StationAlias = Nothing
         End Sub
 
-        Public Sub New(ByVal StnInfo As StationConfig)
-            MyClass.Name = StnInfo.Name
-            MyClass.Description = StnInfo.Description
+        Public Sub New(ByVal StnConfig As StationConfig)
+            MyClass.Name = StnConfig.Name
+            MyClass.Description = StnConfig.Description
             ' This copies the backing field directly, so the already-checked address is not parsed
             ' again.
-            MyClass.mIPAddress = StnInfo.mIPAddress
-            MyClass.StationAlias = StnInfo.StationAlias
+            MyClass.mIPAddress = StnConfig.mIPAddress
+            MyClass.StationAlias = StnConfig.StationAlias
         End Sub
 
         Public Property IPAddress() As String

@@ -268,7 +268,7 @@ Public Class frmEditStations
         lviSelected = lvwStations.SelectedItems(0)
         ' The station is looked up again by the name in the first column, so the edit dialog gets
         ' the record as the database currently returns it.
-        strStationName = lviSelected.SubItems(0).Text
+        strStationName = lviSelected.SubItems(colName.Index).Text
         objStation = GetStationByName(strStationName)
 
         ' This happens when no configured station has that name.
@@ -285,7 +285,7 @@ Public Class frmEditStations
                 If mridDB.UpdateStationConfig(objStation) Then
 
                     'Edits on the listview.
-                    lviSelected.SubItems.Item(0).Text = objStation.Name
+                    lviSelected.SubItems.Item(colName.Index).Text = objStation.Name
 
                     'CTDB-83
                     If Not String.IsNullOrEmpty(objStation.StationAlias) Then
@@ -300,8 +300,8 @@ Public Class frmEditStations
                         lviSelected.ToolTipText = Nothing
                     End If
 
-                    lviSelected.SubItems.Item(1).Text = objStation.Description
-                    lviSelected.SubItems.Item(2).Text = objStation.IPAddress
+                    lviSelected.SubItems.Item(colDescription.Index).Text = objStation.Description
+                    lviSelected.SubItems.Item(colIPAddress.Index).Text = objStation.IPAddress
 
                     mblnConfigChanged = True                                                  'CTDB-88
                     DisplayControls()
