@@ -24,7 +24,7 @@ Public Class Settings
 End Class
 
 ''' <summary>
-''' Display texts of the main window.
+''' Display texts of the station lists.
 ''' </summary>
 Public Class DisplayProperties
     Public Const StationAliasFormat As String = "Alias: {0}"

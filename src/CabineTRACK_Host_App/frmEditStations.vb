@@ -224,7 +224,7 @@ Public Class frmEditStations
             ' Aliased stations are drawn in inverted colours, with the alias shown in the tooltip.
             lviStation.BackColor = Color.Black
             lviStation.ForeColor = Color.White
-            lviStation.ToolTipText = String.Format("Alias: {0}", objStation.StationAlias)
+            lviStation.ToolTipText = String.Format(DisplayProperties.StationAliasFormat, objStation.StationAlias)
         End If
 
         lviStation.Tag = objStation
@@ -291,7 +291,7 @@ Public Class frmEditStations
                     If Not String.IsNullOrEmpty(objStation.StationAlias) Then
                         lviSelected.BackColor = Color.Black
                         lviSelected.ForeColor = Color.White
-                        lviSelected.ToolTipText = String.Format("Alias: {0}", objStation.StationAlias)
+                        lviSelected.ToolTipText = String.Format(DisplayProperties.StationAliasFormat, objStation.StationAlias)
                     Else
                         ' Colours are reset explicitly because the row may still show the alias
                         ' styling from before the edit.
