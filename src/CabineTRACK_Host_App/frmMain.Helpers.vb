@@ -11,19 +11,6 @@ Partial Public Class frmMain
     ''' Scans every row and compares the station-name column exactly. Returns Nothing when no row
     ''' matches, so callers must check for it; if names repeat, the first matching row wins.
     ''' </summary>
-    Private Function FindItemByName(ByVal stationName As String) As ListViewItem
-        For Each item As ListViewItem In Me.lsvStations.Items
-            If item.SubItems(clnStationName.Index).Text = stationName Then
-                Return item
-            End If
-        Next
-        Return Nothing
-    End Function
-
-    ''' <summary>
-    ''' Same linear scan, over the same column. Returns Nothing when absent, and the first match
-    ''' wins on duplicates.
-    ''' </summary>
     Private Function FindItemByText(ByVal stationName As String) As ListViewItem
         For Each item As ListViewItem In Me.lsvStations.Items
             If item.SubItems(clnStationName.Index).Text = stationName Then

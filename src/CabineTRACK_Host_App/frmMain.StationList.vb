@@ -221,7 +221,7 @@ Namespace CabineTRACK_Host_App
 
             For i As Integer = 0 To stationIds.Count - 1
                 Dim stationId As String = stationIds(i)
-                Dim item As ListViewItem = FindItemByName(stationId)
+                Dim item As ListViewItem = FindItemByText(stationId)
 
                 If item IsNot Nothing Then
                     Me.lsvStations.Items.Remove(item)
